@@ -101,7 +101,7 @@ Module ExportModules
             Jednani_New = True
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.source, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
         myCMD = Nothing
@@ -170,7 +170,7 @@ Module ExportModules
             mydcm = Nothing
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.source, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try
     End Function
 
@@ -210,7 +210,7 @@ Module ExportModules
 
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.source, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try
 
         Return result
@@ -279,7 +279,7 @@ Module ExportModules
             readerSearch.Close()
             readerSearch = Nothing
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.source, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
 LV:

@@ -11,7 +11,7 @@ Public Class FrmAttachConfig
             Me.Icon = My.Resources._1449845639_Send
             xml_settings.Settings_BRADATOAttach_Paths_GetToListBox(LBAttachPaths)
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.source, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -20,7 +20,7 @@ Public Class FrmAttachConfig
         Try
             Me.Close()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.source, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -42,7 +42,7 @@ Public Class FrmAttachConfig
             End If
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.source, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -59,7 +59,7 @@ Public Class FrmAttachConfig
                 MsgBox("Není žádná položka.", MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.source, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -74,7 +74,7 @@ Public Class FrmAttachConfig
             Me.DialogResult = DialogResult.OK
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.source, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -86,7 +86,7 @@ Public Class FrmAttachConfig
             Me.DialogResult = DialogResult.OK
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.source, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub

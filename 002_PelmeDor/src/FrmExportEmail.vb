@@ -112,7 +112,7 @@ Public Class FrmExportEmail
             End Select
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -152,7 +152,7 @@ Public Class FrmExportEmail
                 FileDeleteAllInFolder(GlobalMyMail.attachPathTmp)
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -187,7 +187,7 @@ Public Class FrmExportEmail
             ' This releases only the Process object. The started program keeps running.
             myProcess.Dispose()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -207,7 +207,7 @@ Public Class FrmExportEmail
             SetAttachPath()
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -235,7 +235,7 @@ Public Class FrmExportEmail
 
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -276,7 +276,7 @@ Public Class FrmExportEmail
 
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -284,7 +284,7 @@ Public Class FrmExportEmail
         Try
             LoadComboExistFirmaID()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -337,7 +337,7 @@ Public Class FrmExportEmail
             If CheckBoxZakazka.Checked Then ComboZakazkaID.DataSource = Nothing
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -393,7 +393,7 @@ Public Class FrmExportEmail
             End If
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
         Me.Cursor = Cursors.Default
@@ -406,7 +406,7 @@ Public Class FrmExportEmail
         Try
             LoadComboExistPers()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -458,7 +458,7 @@ Public Class FrmExportEmail
             End If
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -509,7 +509,7 @@ Public Class FrmExportEmail
             End If
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -533,7 +533,7 @@ Public Class FrmExportEmail
             End If
             ZjistiDuplicitu(Me)
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -554,7 +554,7 @@ Public Class FrmExportEmail
             End If
             ZjistiDuplicitu(Me)
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -571,7 +571,7 @@ Public Class FrmExportEmail
             End If
             ZjistiDuplicitu(Me)
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -582,7 +582,7 @@ Public Class FrmExportEmail
         Try
             LVKontakt.Items.Item(LVKontakt.FocusedItem.Index).SubItems(8).Text = TxNewPersTitul.Text
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -590,7 +590,7 @@ Public Class FrmExportEmail
         Try
             LVKontakt.Items.Item(LVKontakt.FocusedItem.Index).SubItems(9).Text = TxNewTelefon.Text
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -626,7 +626,7 @@ Public Class FrmExportEmail
             End If
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -640,7 +640,7 @@ Public Class FrmExportEmail
                 getValueComboZakazka = ComboZakazkaID.SelectedValue
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try
     End Function
     ''' <summary>
@@ -693,7 +693,7 @@ Public Class FrmExportEmail
             If ComboZakazkaID.SelectedIndex = -1 Then ComboZakazkaID.DroppedDown = True
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
         Me.Cursor = Cursors.Default
@@ -706,7 +706,7 @@ Public Class FrmExportEmail
         Try
             LoadComboMAkce()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -728,7 +728,7 @@ Public Class FrmExportEmail
                 End If
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -742,7 +742,7 @@ Public Class FrmExportEmail
                 getValueComboMAkce = arrayListComboMAkce(ComboMAkce.SelectedIndex)
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try
     End Function
     ''' <summary>
@@ -770,7 +770,7 @@ Public Class FrmExportEmail
             End If
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
         Me.Cursor = Cursors.Default
@@ -792,7 +792,7 @@ Public Class FrmExportEmail
                 End If
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
 
@@ -804,7 +804,7 @@ Public Class FrmExportEmail
                 getValueComboOblast = ComboOblastID.SelectedValue
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try
     End Function
     ''' <summary>
@@ -849,7 +849,7 @@ Public Class FrmExportEmail
             If ComboOblastID.SelectedIndex = -1 Then ComboOblastID.DroppedDown = True
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
         Me.Cursor = Cursors.Default
@@ -938,7 +938,7 @@ Public Class FrmExportEmail
                             vSQLData.Close()
                             vSQL = Nothing
                         Catch ex As Exception
-                            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+                            logWrite.Add(EnumlogWriteType.error, ex.Message)
                             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
                         End Try
                         If Not vJINXDuplList.Contains(globalBRADATOSmanIDbyUser) Then vJINXDuplList.Add(globalBRADATOSmanIDbyUser)
@@ -952,7 +952,7 @@ Public Class FrmExportEmail
 
                             vSQL.ExecuteReader()
                         Catch ex As Exception
-                            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+                            logWrite.Add(EnumlogWriteType.error, ex.Message)
                             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
                         End Try
 
@@ -985,7 +985,7 @@ Public Class FrmExportEmail
 
 
         Catch ex As System.Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         Finally
             Me.Cursor = Cursors.Default
@@ -1032,7 +1032,7 @@ Public Class FrmExportEmail
             ContextMenuDoklady.Show(vP)
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -1074,7 +1074,7 @@ Public Class FrmExportEmail
                     vResult = vDoklad.Nabidka()
             End Select
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
 
@@ -1090,7 +1090,7 @@ Public Class FrmExportEmail
             ' False keeps an already loaded list and its selection.
             LoadComboZakazka(False)
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
 
@@ -1099,7 +1099,7 @@ Public Class FrmExportEmail
         Try
             LoadComboOblast()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Failed, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub

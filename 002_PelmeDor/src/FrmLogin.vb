@@ -43,7 +43,7 @@ Public Class FrmLogin
             End Select
             System.Windows.Forms.Application.DoEvents()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.oError, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -63,7 +63,7 @@ Public Class FrmLogin
                 ButtonLogin_Click(sender, e)
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.oError, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -72,7 +72,7 @@ Public Class FrmLogin
             TimerAutoLogin.Enabled = False
             ButtonLogin.Text = "Přihlásit"
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.oError, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -115,7 +115,7 @@ Public Class FrmLogin
                        "BRADATO Mail Icon")
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.oError, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
 
@@ -186,14 +186,14 @@ Public Class FrmLogin
                             MsgBox("Nesprávně zadán název uživatele nebo heslo!", MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
                         End If
                     Else
-                        logWrite.Add(EnumlogWriteType.oError, "Nepodařilo se připojit k bradato:", xPath, "exit path: " & IO.File.Exists(xPath))
+                        logWrite.Add(EnumlogWriteType.error, "Nepodařilo se připojit k bradato:", xPath, "exit path: " & IO.File.Exists(xPath))
                         MsgBox("Nepodařilo se připojit k bradato:  " & xPath, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
                     End If
                 Else
                     MsgBox("Cesta: " & xPath & " Neexistuje.", MsgBoxStyle.Information, "BRADATO Mail Icon")
                 End If
             Catch ex As Exception
-                logWrite.Add(EnumlogWriteType.oError, ex.Message)
+                logWrite.Add(EnumlogWriteType.error, ex.Message)
                 MsgBox(ex.Message, MsgBoxStyle.Critical, "BRADATO Mail Icon")
             End Try
         Finally
@@ -211,7 +211,7 @@ Public Class FrmLogin
             cfgXML.xml.BRADATO.Path.Inx = ListBoxBRADATOPath.SelectedIndex
             cfgXML.Save()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.oError, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -231,7 +231,7 @@ Public Class FrmLogin
                     End If
             End Select
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.oError, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -247,7 +247,7 @@ Public Class FrmLogin
             TimerAutoReset()
             TimerAutoLogin.Enabled = CheckBoxAutoLogin.Checked
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.oError, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -258,7 +258,7 @@ Public Class FrmLogin
         Try
             TimerAutoReset()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.oError, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -266,7 +266,7 @@ Public Class FrmLogin
         Try
             TimerAutoReset()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.oError, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -302,7 +302,7 @@ Public Class FrmLogin
             Dim settingsForm As New FrmSettings
             settingsForm.ShowDialog()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.oError, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub

@@ -55,7 +55,7 @@ Public Class FrmSettings
 
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.write, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
 
@@ -102,7 +102,7 @@ Public Class FrmSettings
             Me.Hide()
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.write, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
 
@@ -131,7 +131,7 @@ Public Class FrmSettings
             txIMAPfolder.Text = CStr(lFrm.Tag)
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.write, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
 
@@ -154,7 +154,7 @@ Public Class FrmSettings
             txIMAPfolderOut.Text = CStr(lFrm.Tag)
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.write, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub

@@ -17,7 +17,7 @@ Public Class Doklady
 
             ObjC = New ObjectCreate(_frm)
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.ERR, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -44,7 +44,7 @@ Public Class Doklady
             _obdazo.POBJ()
             _obdazo.Dispose()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.ERR, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
         Return True
@@ -93,7 +93,7 @@ Public Class Doklady
             _OK = True
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.ERR, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
         Return _OK
@@ -136,7 +136,7 @@ Public Class Doklady
             _OK = True
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.ERR, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
         Return _OK
@@ -155,7 +155,7 @@ Public Class Doklady
             Next
             retVal = True
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.ERR, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
         CheckFirst = retVal
@@ -198,7 +198,7 @@ Public Class Doklady
                 cmd.Dispose()
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.ERR, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
     End Sub

@@ -61,7 +61,7 @@ Public Class FrmTemp
             End Select
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Execut, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try
 
     End Sub

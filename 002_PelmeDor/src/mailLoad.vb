@@ -76,7 +76,7 @@ Public Class mailLoad
             globalBRADATOSmanIDbyUser = Bradato.GetSmanIDbyUZIV(globalBRADATOLogedUserID)
             forOutlook = True
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+            logWrite.Add(EnumlogWriteType.error, {ex.Message})
             MsgBox(ex.Message, , "BRADATO Mail Icon")
         Finally
             oInsp = Nothing
@@ -139,7 +139,7 @@ Public Class mailLoad
             globalBRADATOSmanIDbyUser = Bradato.GetSmanIDbyUZIV(globalBRADATOLogedUserID)
             forIMAP = True
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+            logWrite.Add(EnumlogWriteType.error, {ex.Message})
             MsgBox(ex.Message, , "BRADATO Mail Icon")
         Finally
 
@@ -183,7 +183,7 @@ Public Class mailLoad
             GlobalMyMail.mailHead &= "Kopie: " & recipientCC & vbCrLf
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+            logWrite.Add(EnumlogWriteType.error, {ex.Message})
             MsgBox(ex.Message, , "BRADATO Mail Icon")
         End Try
     End Sub
@@ -227,7 +227,7 @@ Public Class mailLoad
                 End Select
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+            logWrite.Add(EnumlogWriteType.error, {ex.Message})
             MsgBox(ex.Message, , "BRADATO Mail Icon")
         End Try
     End Sub
@@ -286,7 +286,7 @@ Public Class mailLoadToForm
 
             frm.ButtonExport.Enabled = True
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+            logWrite.Add(EnumlogWriteType.error, {ex.Message})
             MsgBox(ex.Message, , "BRADATO Mail Icon")
         End Try
     End Sub
@@ -330,7 +330,7 @@ Public Class mailLoadToForm
             ' Lets the form repaint before the contact lookup runs.
             Application.DoEvents()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+            logWrite.Add(EnumlogWriteType.error, {ex.Message})
             MsgBox(ex.Message, , "BRADATO Mail Icon")
         End Try
     End Sub
@@ -367,7 +367,7 @@ Public Class mailLoadToForm
                     ilAttach.Images.Add(attachment.File, ikona)
                     ikona.Dispose()
                 Catch ex As Exception
-                    logWrite.Add(EnumlogWriteType.error_, {"načtení ikony", ex.Message})
+                    logWrite.Add(EnumlogWriteType.error, {"načtení ikony", ex.Message})
                 End Try
 seIF:
                 lvAttach.Items.Add(AttacheNameShort(attachment.File))
@@ -388,7 +388,7 @@ seIF:
             Next
             GC.Collect()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+            logWrite.Add(EnumlogWriteType.error, {ex.Message})
             MsgBox(ex.Message, , "BRADATO Mail Icon")
         End Try
     End Sub
@@ -402,7 +402,7 @@ seIF:
                 AttacheNameShort = name
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+            logWrite.Add(EnumlogWriteType.error, {ex.Message})
             AttacheNameShort = name
         End Try
     End Function
@@ -422,7 +422,7 @@ seIF:
                 AttacheSize = (Math.Sign(Size) * num).ToString() + sizeList(place)
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+            logWrite.Add(EnumlogWriteType.error, {ex.Message})
             AttacheSize = "0" & sizeList(0)
         End Try
     End Function

@@ -44,7 +44,7 @@ Class mailLoad_IMAP
                             attachFile.Message.WriteTo(stream)
                         End Using
                     Catch ex As Exception
-                        logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+                        logWrite.Add(EnumlogWriteType.error, {ex.Message})
                         MsgBox(ex.Message, , "BRADATO Mail Icon")
                     End Try
 
@@ -63,7 +63,7 @@ Class mailLoad_IMAP
                             attachFile.Content.DecodeTo(stream)
                             stream.Close()
                         Catch ex As Exception
-                            logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+                            logWrite.Add(EnumlogWriteType.error, {ex.Message})
                             MsgBox(ex.Message, , "BRADATO Mail Icon")
                         End Try
 
@@ -104,7 +104,7 @@ Class mailLoad_IMAP
             Next
             GC.Collect()
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.error_, {ex.Message})
+            logWrite.Add(EnumlogWriteType.error, {ex.Message})
             MsgBox(ex.Message, , "BRADATO Mail Icon")
         End Try
     End Sub
@@ -140,7 +140,7 @@ Class mailLoad_IMAP
                 GlobalImapClient.MoveMessage(folderOut)
             End If
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.error_, {ex.Message, folderOut})
+            logWrite.Add(EnumlogWriteType.error, {ex.Message, folderOut})
             MsgBox("Chyba při přesunu emailu do 'Zpracované': " & ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
     End Sub

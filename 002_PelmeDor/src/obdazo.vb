@@ -38,7 +38,7 @@ Public Class obdazo
             Next
             If intCount = 0 Then PublicModule.MsgBox("Nebyla nalezena příloha XLS/CSV určená k importu!", MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Execut, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             PublicModule.MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -322,7 +322,7 @@ Done:
             End If
 
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Execut, ex.Message, Path.GetFileName(strFile))
+            logWrite.Add(EnumlogWriteType.error, ex.Message, Path.GetFileName(strFile))
             PublicModule.MsgBox(ex.Message & vbNewLine & vbNewLine & Path.GetFileName(strFile), MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
         releaseObject(oApp)
@@ -332,14 +332,14 @@ Done:
     ''' Returns the trimmed cell text. A null cell gives an empty string. A COM error is logged and
     ''' also gives an empty string. Date cells come back as text in the current culture.
     ''' </summary>
-    Private Function getValueFromCell(ApExcel As Object, RowIndex, ColIndex) As String
+    Private Function getValueFromCell(ApExcel As Object, RowIndex As Object, ColIndex As Object) As String
         Dim returnStr As String = ""
         Try
             returnStr = ApExcel.Cells(RowIndex, ColIndex).Value '>Dates Get converted
             If IsNothing(returnStr) Then returnStr = ""
             returnStr = Trim(returnStr)
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.Execut, ex.Message, RowIndex, ColIndex)
+            logWrite.Add(EnumlogWriteType.error, ex.Message, RowIndex, ColIndex)
         End Try
 
         Return returnStr

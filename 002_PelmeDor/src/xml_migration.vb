@@ -15,7 +15,7 @@ Public Class xml_migration
                 End If 'makeNewFile
             End If 'IO.File.Exists
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.ERR, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox("xml_migration.make" & vbNewLine & ex.Message, MsgBoxStyle.Critical, "BRADATO Mail Icon")
         End Try
     End Sub
@@ -88,7 +88,7 @@ Public Class xml_migration
 
             Return True
         Catch ex As Exception
-            logWrite.Add(EnumlogWriteType.ERR, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox("xml_migration.makeNewFile" & vbNewLine & ex.Message, MsgBoxStyle.Critical, "BRADATO Mail Icon")
         End Try
         Return False

@@ -39,7 +39,7 @@ Module xml_settings
                 listBox.SelectedIndex = Val(Inx)
             End If
         Catch ex As Exception
-            Add(EnumlogWriteType.Err, ex.Message)
+            Add(EnumlogWriteType.error, ex.Message)
         End Try
     End Sub
 
@@ -56,7 +56,7 @@ Module xml_settings
                 listBox.SelectedIndex = PublicVars.cfgXML.xml.BRADATO.AttachPaths.Inx
             End If
         Catch ex As Exception
-            Add(EnumlogWriteType.Err, ex.Message)
+            Add(EnumlogWriteType.error, ex.Message)
         End Try
     End Sub
 

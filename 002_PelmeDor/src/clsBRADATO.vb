@@ -2,7 +2,7 @@ Imports Microsoft.VisualBasic
 Imports System.Data.OleDb
 Imports PrileRa
 
-<Runtime.InteropServices.Guid("B3F4FFCC-13E8-4200-990B-7BABD70EEE3E")> Public Class clsS4S
+<Runtime.InteropServices.Guid("B3F4FFCC-13E8-4200-990B-7BABD70EEE3E")> Public Class clsBRADATO
     Private mDBBackEnd As Integer = 0
     Private mDB1 As OleDbConnection
     Private mDB2 As OleDbConnection
@@ -64,20 +64,20 @@ Imports PrileRa
         Dim srv = ""
         Dim dbn = ""
         Try
-            If IO.File.Exists(S4SPath & "s4s.ini") Then
+            If IO.File.Exists(S4SPath & "bradato.ini") Then
                 mDBBackEnd = 1
-                Dim S4SIni As New PrileRa.IniFile(S4SPath & "s4s.ini")
+                Dim S4SIni As New PrileRa.IniFile(S4SPath & "bradato.ini")
                 srv = S4SIni.Read("MSSQL", "SERVER_NAME", "")
                 dbn = S4SIni.Read("MSSQL", "DATABASE_NAME", "")
                 cny = String.Format("Provider=SQLNCLI;Server={0};Database={1};Uid={2};Pwd={3};", srv, dbn, MSSQLuser, MSSQLpass)
                 mDB1 = New OleDbConnection(cny)
                 mDB1.Open()
-            ElseIf IO.File.Exists(S4SPath & "s4s-dat1.mdb") Then
+            ElseIf IO.File.Exists(S4SPath & "bradato-dat1.mdb") Then
                 mDBBackEnd = 2
-                cny = String.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source={0}{1}mdb;Jet OLEDB:System database ={2};User ID={3};Password={4}", S4SPath & "s4s-dat1.", "", S4SPath & "s4s-syst.mdw", MDWuser, MDWpass)
+                cny = String.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source={0}{1}mdb;Jet OLEDB:System database ={2};User ID={3};Password={4}", S4SPath & "bradato-dat1.", "", S4SPath & "bradato-syst.mdw", MDWuser, MDWpass)
                 mDB1 = New OleDbConnection(cny)
                 mDB1.Open()
-                cny = String.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source={0}{1}mdb;Jet OLEDB:System database ={2};User ID={3};Password={4}", S4SPath & "s4s-dat2.", "", S4SPath & "s4s-syst.mdw", MDWuser, MDWpass)
+                cny = String.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source={0}{1}mdb;Jet OLEDB:System database ={2};User ID={3};Password={4}", S4SPath & "bradato-dat2.", "", S4SPath & "bradato-syst.mdw", MDWuser, MDWpass)
                 mDB2 = New OleDbConnection(cny)
                 mDB2.Open()
             Else
@@ -164,7 +164,7 @@ Imports PrileRa
             cmd.Parameters.AddWithValue("@OLDKEY", If(_ID, ""))
             cmd.Parameters.AddWithValue("@NEWKEY", If(_ID, ""))
             cmd.Parameters.AddWithValue("@FILENAME", If(_Table, ""))
-            cmd.Parameters.AddWithValue("@NAMEUSER", If(PublicVars.globalS4SLogedUserID, ""))
+            cmd.Parameters.AddWithValue("@NAMEUSER", If(PublicVars.globalBRADATOLogedUserID, ""))
             cmd.ExecuteNonQuery()
             cmd = Nothing
         Catch ex As Exception
@@ -308,9 +308,9 @@ Imports PrileRa
             'Načtení přednastaveného pole pro daný typ dokladu, počátku řady (dfID) a vzoru rozsahu (maxID_Like)
             sel = "SELECT [TEXT1], [TEXT5]  
                    FROM [GENERAL]
-                   WHERE [USERNAME]='_RANGE' AND [KEY1]='" & PublicVars.S4s.MainHID & "' AND [KEY2]='" & pTableName & "'"
+                   WHERE [USERNAME]='_RANGE' AND [KEY1]='" & PublicVars.Bradato.MainHID & "' AND [KEY2]='" & pTableName & "'"
 
-            cmd = New OleDbCommand(sel, PublicVars.S4s.mDBSwitch(1))
+            cmd = New OleDbCommand(sel, PublicVars.Bradato.mDBSwitch(1))
             reader = cmd.ExecuteReader
             If reader.HasRows Then
                 reader.Read()
@@ -462,7 +462,7 @@ Imports PrileRa
         End If
         sMaxID &= " ORDER BY [" & pField & "] DESC"
 
-        Dim cms = New OleDbCommand(sMaxID, PublicVars.S4s.mDBSwitch(pFromTableDBnumber))
+        Dim cms = New OleDbCommand(sMaxID, PublicVars.Bradato.mDBSwitch(pFromTableDBnumber))
         Dim rds = cms.ExecuteReader
         If rds.HasRows Then
             rds.Read()
@@ -712,7 +712,7 @@ Imports PrileRa
         Dim ret As String = ""
 
         Try
-            If PublicVars.S4s.General_All1_Load("LOG1", "_ALL", "_ORDR_CFG1", 0) Then
+            If PublicVars.Bradato.General_All1_Load("LOG1", "_ALL", "_ORDR_CFG1", 0) Then
                 cnyLoad = "SELECT TOP 1 [SMAN ID] FROM [KONTAKT] WHERE [FIRMA ID] = ?"
                 Dim cmd = New OleDbCommand(cnyLoad, mDBSwitch(1))
                 cmd.Parameters.AddWithValue("@FIRMAID", If(FirmaID, ""))
