@@ -15,11 +15,7 @@ namespace PrileRa
     /// </summary>
     public class Settings<T> where T : new()
     {
-        /// <summary>
-        /// Static, so it is shared by every Settings&lt;T&gt; with the same T; a second instance
-        /// with another suffix redirects Save and Load of the first.
-        /// </summary>
-        private static string _FullPathFile;
+        private string _FullPathFile;
         public T xml;
         /// <summary>
         /// Second copy read from the same file, kept as the on-disk state to detect changes when
