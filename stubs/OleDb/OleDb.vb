@@ -41,7 +41,8 @@ Namespace Global.System.Data.OleDb
         Public Sub Open()
             Dim file As String = Part("Data Source")
             IsAccess = file <> ""
-            If Not IsAccess Then file = IO.Path.Combine(Part("Server").Replace("\", "/"), Part("Database") & ".db")
+            If Not IsAccess Then file = IO.Path.Combine(Part("Server"), Part("Database") & ".db")
+            file = file.Replace("\"c, IO.Path.DirectorySeparatorChar)
             If Not IO.File.Exists(file) Then Throw New OleDbException("Database file not found: " & file)
             SqliteFunction.RegisterFunction(GetType(AccessLike))
             Sqlite = New SqliteConnection("Data Source=" & file & ";Version=3")
