@@ -209,7 +209,7 @@ Imports PrileRa
                 cmd.CommandText = "SELECT TOP 1 max([" & Field & "]) AS maxCALID FROM [" & TableName & "]"
                 reader = cmd.ExecuteReader
                 While reader.Read
-                    new_ID = reader("maxCALID")
+                    new_ID = reader("maxCALID").ToString
                 End While
                 reader.Close()
             Else

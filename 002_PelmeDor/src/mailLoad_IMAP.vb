@@ -83,7 +83,7 @@ Class mailLoad_IMAP
                     ' Content-ID is stored inside angle brackets; they are stripped so the bare id
                     ' can be found in the HTML, where it is referenced as cid:id.
                     For Each tt In attachment.Headers
-                        If tt.Field = "Content-ID" Then
+                        If tt.Field.Equals("Content-ID", StringComparison.OrdinalIgnoreCase) Then
                             ContentID = tt.Value.ToString
                             ContentID = ContentID.Replace("<", "").Replace(">", "")
                             Exit For
