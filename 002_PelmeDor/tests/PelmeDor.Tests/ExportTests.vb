@@ -101,4 +101,74 @@ Public Class ExportTests
         Assert.Equal("S2;S1", Scalar(dat1, "SELECT [SMAN JED] FROM [JEDNANI]"))
         Assert.Equal(1L, Count(dat2, "SELECT COUNT(*) FROM [DELTA] WHERE [FILE NAME]='JEDNANI' AND [AKCE]='U'"))
     End Sub
+
+    <Fact>
+    Public Sub AttachmentsAreNamedAndFiledByTheSettings()
+        For Each setting In {"_OUTPZF=1", "_OUTPCJ=1", "_OUTSDATUM=1", "_OUTMESIC=0", "_OUTROK=1"}
+            Exec(dat2, "UPDATE [GENERAL] SET [TEXT1]=? WHERE [KEY1]=?", setting.Split("="c)(1), setting.Split("="c)(0))
+        Next
+        Assert.True(Load(Message("jana@firma.cz", "Objednávka")))
+        Dim other As String = NewFolder()
+        Using boxes As New MessageBoxes, frm As New FrmExportEmail
+            frm.LabelBRADATOPath.Text = globalBRADATOPath
+            Call New mailLoadToForm().toForm(frm)
+            frm.ChBoxSaveHtml.Checked = False
+            frm.lvAttach.Items(0).Checked = False
+            GlobalMyMail.attachPath = other
+            Dim encl As String = Nothing
+            Call New ObjectCreate(frm).Uloz("JEDNANI", "1234", "FIRMA", encl)
+            Dim name As String = "FRM1234-2_poptavka-" & DateTime.Now.ToString("yyyyMMdd") & ".pdf"
+            Assert.Equal(name, encl)
+            Assert.True(System.IO.File.Exists(other & Year & "/" & name))
+            Assert.Equal("!" & other.Replace("/", "\") & Year & "\" & name, Scalar(dat2, "SELECT [PATHNAME] FROM [OBJECT] WHERE [REC ID]='1234'"))
+            ' Customer 472's offers go into one folder per offer, recorded as a whole.
+            Dim enclOffer As String = Nothing
+            Call New ObjectCreate(frm).Uloz("NABIDKA", "N-1", "FIRMA", enclOffer)
+            Assert.Null(enclOffer)
+            Assert.True(System.IO.File.Exists(dir & "2_OBCHOD/POPTAVKY UC/N-1/FRMN-1-2_poptavka-" & DateTime.Now.ToString("yyyyMMdd") & ".pdf"))
+            Assert.Equal(Path.Combine("2_OBCHOD\POPTAVKY UC\", "N-1", "*.*"), Scalar(dat2, "SELECT [PATHNAME] FROM [OBJECT] WHERE [REC ID]='N-1'"))
+            Assert.Empty(boxes.Texts)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub JednaniTakesHeaderAndTheSqlFormCapsTheBody()
+        Dim sqlDir = SqlFolder()
+        Exec(sqlDir & "company.db", "INSERT INTO [UZIV] ([UZIV ID],[SMAN ID]) VALUES ('JAN','S9')")
+        For Each folder In {dir, sqlDir}
+            Assert.True(Login(folder, "jan", ""))
+            Dim fresh As New mailLoad()
+            globalBRADATOSmanIDbyUser = Bradato.GetSmanIDbyUZIV(globalBRADATOLogedUserID)
+            GlobalMyMail.mailHead = "Od: a@b.cz"
+            GlobalMyMail.listMailPrijOdde = "x@y.cz;‡a@b.cz"
+            Using frm As New FrmExportEmail
+                frm.TxMailBody.Text = New String("x"c, 5000)
+                frm.TxMailSubject.Text = New String("s"c, 120)
+                frm.ChBoxSaveHeader.Checked = True
+                frm.ChBoxFLAGREAD.Checked = True
+                Assert.True(Jednani_New(frm, "FIRMA", -1, "EMI", "EMO", "Z1", "M1", "O1"))
+            End Using
+        Next
+        Dim access As String = CStr(Scalar(dat1, "SELECT [ZAZNAM JED] FROM [JEDNANI]"))
+        Assert.StartsWith("Od: a@b.cz" & vbCrLf & vbCrLf & "xxx", access)
+        Assert.Equal(5014, access.Length)
+        Dim sql As String = CStr(Scalar(sqlDir & "company.db", "SELECT [ZAZNAM JED] FROM [JEDNANI]"))
+        Assert.Equal(4000, sql.Length)
+        Assert.EndsWith("x ...", sql)
+        Assert.Equal("1|FIRMA||Z1|M1|O1|EMI|1|E|100|1|x@y.cz;‡a@b.cz|S9", Scalar(sqlDir & "company.db",
+            "SELECT [JEDNANI ID] || '|' || [FIRMA ID] || '|' || IFNULL([PERS ID],'') || '|' || [ZAKAZKA ID] || '|' || [MAKCE ID] || '|' || [OBLAST LIST] || '|' || [TYP JED] || '|' || [FLAG PRIJEM] || '|' || [TYP KANAL] || '|' || LENGTH([TEMA JED]) || '|' || [FLAG READ] || '|' || [VYROBCE LIST] || '|' || [KDO JED] FROM [JEDNANI]"))
+    End Sub
+
+    <Fact>
+    Public Sub BodyFiltersCutBlacklistAndCompress()
+        Exec(dat2, "INSERT INTO [GENERAL] ([USERNAME],[KEY1],[MEMO1]) VALUES ('jan','_BlackList','<sig>*</sig>')")
+        Exec(dat2, "INSERT INTO [GENERAL] ([USERNAME],[KEY1],[MEMO1]) VALUES ('jan','_BlackList','Sent from phone')")
+        Assert.Equal("Helloend ", blacklistCutter("Hello<sig>bye</sig>end Sent from phone"))
+        Assert.Equal("a b c.d" & vbCrLf & "e", Conv2Manag("a  b" & vbTab & vbTab & "c..d " & vbCrLf & vbCrLf & " e", 0, True))
+        Assert.Equal("a b c.d e", Conv2Manag("a  b" & vbTab & vbTab & "c..d " & vbCrLf & vbCrLf & " e"))
+        Assert.Equal("a b", Conv2Manag("a   b c", -3))
+        Assert.Equal("1", Conv2Manag(""))
+        globalBRADATOLogedUserID = "eva"
+        Assert.Equal("Hello<sig>x</sig>", blacklistCutter("Hello<sig>x</sig>"))
+    End Sub
 End Class
