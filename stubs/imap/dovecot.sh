@@ -1,7 +1,7 @@
 #!/usr/bin/env bash
 # Local IMAP server for tests and tries: Debian's dovecot-imapd with a config of its own, on
 # 127.0.0.1:${IMAP_PORT:-11143}, plain login (no TLS), user "test" with password "heslo", maildir
-# under ${IMAP_DIR:-/tmp/pelmedor-imap}.
+# under ${IMAP_DIR:-/tmp/pelmedor-imap}, with the folders INBOX and Done.
 #   dovecot.sh start [message.eml ...]   start it and put the given messages into INBOX
 #   dovecot.sh stop
 set -euo pipefail
@@ -14,7 +14,7 @@ start)
   shift
   [ -f "$CONF" ] && /usr/sbin/dovecot -c "$CONF" stop 2>/dev/null || true
   rm -rf "$DIR"
-  mkdir -p "$DIR/run" "$DIR/state" "$DIR/mail/test/new" "$DIR/mail/test/cur" "$DIR/mail/test/tmp"
+  mkdir -p "$DIR/run" "$DIR/state" "$DIR"/mail/test/{new,cur,tmp} "$DIR"/mail/test/.Done/{new,cur,tmp}
   echo "test:{PLAIN}heslo" > "$DIR/passwd"
   cat > "$CONF" <<CONF
 protocols = imap
