@@ -3,7 +3,6 @@
 # Starts the local servers the tests use, on loopback, and stops them afterwards.
 set -euo pipefail
 cd "$(dirname "$0")"
-export MONO_IOMAP=all
 stubs/imap/dovecot.sh start
 trap 'stubs/imap/dovecot.sh stop' EXIT
 xvfb-run -a dotnet test MailFiling.slnx --blame-hang-timeout 5m "$@"
