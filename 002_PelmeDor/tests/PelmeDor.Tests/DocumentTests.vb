@@ -36,19 +36,6 @@ Public Class DocumentTests
         Assert.True(New mailLoad().forIMAP())
     End Sub
 
-    Private Function OpenExportForm() As FrmExportEmail
-        For Each name In {"FrmLogin", "FrmIMAPselectMail"}
-            If Application.OpenForms(name) Is Nothing Then
-                Dim opener As New Form With {.Name = name}
-                opener.Show()
-            End If
-        Next
-        Dim frm As New FrmExportEmail
-        frm.Show()
-        Application.DoEvents()
-        Return frm
-    End Function
-
     Private Function Lines(db As String, sql As String) As String()
         Dim text = CStr(Scalar(db, "SELECT GROUP_CONCAT(x, '#') FROM (" & sql & ")"))
         Return If(text, "").Split("#"c)

@@ -44,20 +44,6 @@ Public Class ExportTests
         Return New mailLoad().forIMAP()
     End Function
 
-    ''' <summary>Shows the export window as the program does, after the windows it hides.</summary>
-    Private Function OpenExportForm() As FrmExportEmail
-        For Each name In {"FrmLogin", "FrmIMAPselectMail"}
-            If Application.OpenForms(name) Is Nothing Then
-                Dim opener As New Form With {.Name = name}
-                opener.Show()
-            End If
-        Next
-        Dim frm As New FrmExportEmail
-        frm.Show()
-        Application.DoEvents()
-        Return frm
-    End Function
-
     Private Function Count(db As String, sql As String, ParamArray values As Object()) As Long
         Return CLng(Scalar(db, sql, values))
     End Function

@@ -82,4 +82,18 @@ Public Module TestData
         Bradato.MainHID = CInt(Bradato.General_All1_Load("INT1", globalBRADATOLogedUserID, "_ACTIVEHDR", 0))
         Return True
     End Function
+
+    ''' <summary>Shows the export window as the program does, after the windows it hides.</summary>
+    Public Function OpenExportForm() As FrmExportEmail
+        For Each name In {"FrmLogin", "FrmIMAPselectMail"}
+            If Application.OpenForms(name) Is Nothing Then
+                Dim opener As New Form With {.Name = name}
+                opener.Show()
+            End If
+        Next
+        Dim frm As New FrmExportEmail
+        frm.Show()
+        Application.DoEvents()
+        Return frm
+    End Function
 End Module
