@@ -29,6 +29,10 @@ Namespace Global.System.Data.OleDb
         Friend IsAccess As Boolean
         Public Property ConnectionString As String
 
+        Shared Sub New()
+            SqliteFunction.RegisterFunction(GetType(AccessLike))
+        End Sub
+
         Public Sub New(connectionString As String)
             Me.ConnectionString = connectionString
         End Sub
@@ -44,7 +48,6 @@ Namespace Global.System.Data.OleDb
             If Not IsAccess Then file = IO.Path.Combine(Part("Server"), Part("Database") & ".db")
             file = file.Replace("\"c, IO.Path.DirectorySeparatorChar)
             If Not IO.File.Exists(file) Then Throw New OleDbException("Database file not found: " & file)
-            SqliteFunction.RegisterFunction(GetType(AccessLike))
             Sqlite = New SqliteConnection("Data Source=" & file & ";Version=3")
             Sqlite.Open()
         End Sub
@@ -114,10 +117,8 @@ Namespace Global.System.Data.OleDb
                                                     n += 1
                                                     Return "@p" & (n - 1)
                                                 End Function)
-            Dim top = Regex.Match(masked, "\bSELECT\s+TOP\s+(\d+)\s", RegexOptions.IgnoreCase)
-            If top.Success Then
-                masked = masked.Remove(top.Groups(1).Index - 4, top.Groups(1).Length + 5).TrimEnd().TrimEnd(";"c) & " LIMIT " & top.Groups(1).Value
-            End If
+            Dim top = Regex.Match(masked, "\bTOP\s+(\d+)\s+", RegexOptions.IgnoreCase)
+            If top.Success Then masked = masked.Remove(top.Index, top.Length).TrimEnd().TrimEnd(";"c) & " LIMIT " & top.Groups(1).Value
             masked = Regex.Replace(masked, "\b(NOW|GETDATE)\s*\(\s*\)", "strftime('%Y-%m-%d %H:%M:%S','now','localtime')", RegexOptions.IgnoreCase)
             masked = Regex.Replace(masked, "\+(\s*\x01)", "||$1")
             masked = Regex.Replace(masked, "(\x01\d+\x01\s*)\+", "$1||")

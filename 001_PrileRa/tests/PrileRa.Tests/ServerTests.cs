@@ -47,8 +47,8 @@ namespace PrileRa.Tests
 
         public void Dispose()
         {
-            ftp.Kill();
-            api.Kill();
+            // The next test starts servers on the same ports: these must be gone first.
+            foreach (var p in new[] { ftp, api }) { p.Kill(); p.WaitForExit(); }
         }
 
         [Fact]
