@@ -1,7 +1,7 @@
 Imports PrileRa
 
 ''' <summary>
-''' Lists the mailbox folders; a double-click leaves the chosen name in Tag and hides the form.
+''' Lists the mailbox folders; a double-click leaves the chosen name in Tag and ends the dialog.
 ''' </summary>
 Public Class FrmIMAPselectFolder
     Private Sub FrmIMAPselectFolder_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -30,7 +30,8 @@ Public Class FrmIMAPselectFolder
             Exit Sub
         End If
         Me.Tag = ListBox1.SelectedItem.ToString
-        ' Hide rather than Close keeps the form undisposed, so Tag can still be read.
-        Me.Hide()
+        ' Ending the dialog by its result hides the form without disposing it, so Tag can still be
+        ' read.
+        Me.DialogResult = DialogResult.OK
     End Sub
 End Class

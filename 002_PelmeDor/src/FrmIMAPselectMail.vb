@@ -71,7 +71,7 @@ Public Class FrmIMAPselectMail
 
             ' With SelectOpen set, the dialog stays open for another pick.
             If Not (cfgXML.xml.IMAP.SelectOpen) Then
-                Me.Hide()
+                Me.DialogResult = DialogResult.OK
             End If
             LoadingShow(False)
 

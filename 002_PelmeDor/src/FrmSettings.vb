@@ -99,7 +99,7 @@ Public Class FrmSettings
             PublicVars.cfgXML.Save() 'uložení cfg
 
             'zavření
-            Me.Hide()
+            Me.DialogResult = DialogResult.OK
 
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)

@@ -111,6 +111,38 @@ Public Class ImapTests
     End Sub
 
     <Fact>
+    Public Sub SettingsDialogAndFolderPickerLeaveTheirOwnersUsable()
+        Dim login As New FrmLogin
+        login.SetMainMode(EnumMainMode.IMAP)
+        login.Show()
+        Dim settingsEnabled As Boolean, picked As String = Nothing
+        WhenUp(Of FrmSettings)(
+            Sub(settings)
+                settings.txIMAPserver.Text = "127.0.0.1"
+                settings.txIMAPport.Text = "11143"
+                settings.txIMAPlogin.Text = "test"
+                settings.txIMAPpass.Text = "heslo"
+                WhenUp(Of FrmIMAPselectFolder)(
+                    Sub(picker)
+                        picker.ListBox1.SelectedItem = "done" & tag
+                        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(picker.ListBox1, {EventArgs.Empty})
+                    End Sub)
+                settings.btnIMAPfolderOutSet.PerformClick()
+                settingsEnabled = settings.Enabled
+                picked = settings.txIMAPfolderOut.Text
+                settings.ButtonSave.PerformClick()
+                ' A greyed window ignores the click: end it, so the test fails rather than hangs.
+                If settings.Visible Then settings.DialogResult = DialogResult.Cancel
+            End Sub)
+        login.ButtonSettings.PerformClick()
+        Assert.True(settingsEnabled)
+        Assert.Equal("done" & tag, picked)
+        Assert.True(login.Enabled)
+        Assert.Equal("done" & tag, cfgXML.xml.IMAP.folderOut)
+        login.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub LoadsIncomingAndOutgoingMessagesThenMovesThem()
         Dim incoming = ExportTests.Message("Jana <jana@firma.cz>", "Poptávka")
         Dim mixed = CType(incoming.Body, Multipart)

@@ -83,6 +83,22 @@ Public Module TestData
         Return True
     End Function
 
+    ''' <summary>
+    ''' Acts on a window of type T once it is up and ready, from a timer on the test's thread (it
+    ''' ticks in the modal loops the program runs). The timer stops before the action, which may
+    ''' open a modal window of its own.
+    ''' </summary>
+    Public Sub WhenUp(Of T As Form)(action As Action(Of T), Optional ready As Func(Of T, Boolean) = Nothing)
+        Dim timer As New Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   Dim f = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                                   If f Is Nothing OrElse (ready IsNot Nothing AndAlso Not ready(f)) Then Return
+                                   timer.Dispose()
+                                   action(f)
+                               End Sub
+        timer.Start()
+    End Sub
+
     ''' <summary>Shows the export window as the program does, after the windows it hides.</summary>
     Public Function OpenExportForm() As FrmExportEmail
         For Each name In {"FrmLogin", "FrmIMAPselectMail"}
