@@ -180,7 +180,9 @@ Public Class FrmLogin
                             End Select
                             ' Close runs only after the child dialog has returned. The Closing
                             ' handler then closes the Bradato database, so the child windows must
-                            ' be finished with it by then.
+                            ' be finished with it by then. The form is enabled first, because Mono
+                            ' ignores Close on a disabled form.
+                            Me.Enabled = True
                             Close()
                         Else
                             MsgBox("Nesprávně zadán název uživatele nebo heslo!", MsgBoxStyle.Exclamation, "BRADATO Mail Icon")

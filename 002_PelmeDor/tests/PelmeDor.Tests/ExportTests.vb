@@ -89,6 +89,25 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub LoginWindowClosesOnceTheOutlookExportIsDone()
+        Dim file As String = dir & "open.eml"
+        Message("Jana Nová <jana@firma.cz>", "Poptávka 7").WriteTo(file)
+        Environment.SetEnvironmentVariable("PELMEDOR_OUTLOOK_MESSAGE", file)
+        Environment.SetEnvironmentVariable("PELMEDOR_OUTLOOK_OWNER", "jan@nase.cz")
+        Dim login As New FrmLogin
+        login.SetMainMode(EnumMainMode.Outlook)
+        login.Show()
+        login.ListBoxBRADATOPath.SelectedIndex = login.ListBoxBRADATOPath.Items.Add(globalBRADATOPath)
+        login.TextBoxUserName.Text = "jan"
+        WhenUp(Of FrmExportEmail)(Sub(frm) frm.ButtonExport.PerformClick(), Function(frm) frm.ButtonExport.Enabled)
+        Using boxes As New MessageBoxes
+            login.ButtonLogin.PerformClick()
+            Assert.Contains("Zpráva byla exportována do jednání.", boxes.Texts)
+        End Using
+        Assert.True(login.IsDisposed)
+    End Sub
+
+    <Fact>
     Public Sub AttachmentsAreNamedAndFiledByTheSettings()
         For Each setting In {"_OUTPZF=1", "_OUTPCJ=1", "_OUTSDATUM=1", "_OUTMESIC=0", "_OUTROK=1"}
             Exec(dat2, "UPDATE [GENERAL] SET [TEXT1]=? WHERE [KEY1]=?", setting.Split("="c)(1), setting.Split("="c)(0))
