@@ -351,9 +351,10 @@ Public Class mailLoadToForm
                         ' The thumbnail is scaled to exactly 80×80, so the aspect ratio is not
                         ' kept.
                         Dim img_small As Image = img.GetThumbnailImage(80, 80, Nothing, Nothing)
+                        ' The list keeps the thumbnail and draws it later, so only the full image
+                        ' is disposed.
                         ilAttach.Images.Add(attachment.File, img_small)
                         img.Dispose()
-                        img_small.Dispose()
                         ' Skips the icon step, because the thumbnail already serves as the
                         ' preview.
                         GoTo seIF

@@ -108,6 +108,27 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub PictureAttachmentPaintsInTheExportWindow()
+        Dim msg = Message("Jana Nová <jana@firma.cz>", "Logo")
+        Dim body As New BodyBuilder With {.TextBody = "Logo"}
+        Using png As New Drawing.Bitmap(120, 60), data As New MemoryStream
+            png.Save(data, Drawing.Imaging.ImageFormat.Png)
+            body.Attachments.Add("logo.png", data.ToArray())
+        End Using
+        msg.Body = body.ToMessageBody()
+        Assert.True(Load(msg))
+        Dim errors As New List(Of Exception)
+        Dim handler As Threading.ThreadExceptionEventHandler = Sub(s, e) errors.Add(e.Exception)
+        AddHandler Application.ThreadException, handler
+        Using boxes As New MessageBoxes, frm = OpenExportForm()
+            frm.lvAttach.Refresh()
+            Application.DoEvents()
+        End Using
+        RemoveHandler Application.ThreadException, handler
+        Assert.Empty(errors)
+    End Sub
+
+    <Fact>
     Public Sub AttachmentsAreNamedAndFiledByTheSettings()
         For Each setting In {"_OUTPZF=1", "_OUTPCJ=1", "_OUTSDATUM=1", "_OUTMESIC=0", "_OUTROK=1"}
             Exec(dat2, "UPDATE [GENERAL] SET [TEXT1]=? WHERE [KEY1]=?", setting.Split("="c)(1), setting.Split("="c)(0))
