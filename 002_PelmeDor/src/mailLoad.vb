@@ -124,6 +124,8 @@ Public Class mailLoad
                 If String.IsNullOrEmpty(GlobalMyMail.MailBody) Then
                     GlobalMyMail.MailBody = OneMailImap.HtmlBody
                 End If
+                ' Line ends become CRLF, as Outlook gives them and as the body filters expect.
+                GlobalMyMail.MailBody = GlobalMyMail.MailBody?.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
             Catch ex As Exception
                 GlobalMyMail.mailBody_Error = True
             End Try

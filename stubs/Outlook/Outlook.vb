@@ -5,7 +5,7 @@
 ' ReceivedByEntryID and transport headers), a message from the owner is a sent one. A message
 ' carrying the draft header "X-Unsent: 1" was never saved: its EntryID is empty.
 ' Save() keeps BillingInformation, FlagIcon, FlagRequest and FlagDueBy in "<file>.flags" next to
-' the message file, and loading reads them back.
+' the message file, and loading reads them back. Body has CRLF line ends, as Outlook gives it.
 Imports System.IO
 Imports System.Linq
 
@@ -123,7 +123,7 @@ Namespace Microsoft.Office.Interop.Outlook
             Dim msg = MimeKit.MimeMessage.Load(messageFile)
             EntryID = If(msg.Headers("X-Unsent") = "1", "", If(msg.MessageId, Path.GetFullPath(messageFile)))
             Subject = If(msg.Subject, "")
-            Body = If(msg.TextBody, "")
+            Body = If(msg.TextBody, "").Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
             HTMLBody = If(msg.HtmlBody, "")
             ReceivedTime = msg.Date.LocalDateTime
             SentOn = msg.Date.LocalDateTime

@@ -129,6 +129,31 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub CompressedBodyIsOneLineWithoutTheSignatureInBothModes()
+        Exec(dat2, "INSERT INTO [GENERAL] ([USERNAME],[KEY1],[MEMO1]) VALUES ('jan','_BlackList','<sig>*</sig>')")
+        Environment.SetEnvironmentVariable("PELMEDOR_OUTLOOK_OWNER", "jan@nase.cz")
+        For Each mode In {EnumMainMode.IMAP, EnumMainMode.Outlook}
+            globalMainMode = mode
+            Dim msg = Message("Jana Nová <jana@firma.cz>", "Tělo " & mode.ToString())
+            msg.Body = New TextPart("plain") With {.Text = "Dobrý den," & vbLf & vbLf & "posíláme poptávku." & vbLf & "<sig>Jana" & vbLf & "Nová</sig>"}
+            If mode = EnumMainMode.IMAP Then
+                Assert.True(Load(msg))
+            Else
+                msg.WriteTo(dir & "body.eml")
+                Environment.SetEnvironmentVariable("PELMEDOR_OUTLOOK_MESSAGE", dir & "body.eml")
+                Assert.True(New mailLoad().forOutlook())
+            End If
+            Using boxes As New MessageBoxes
+                Dim frm = OpenExportForm()
+                frm.ChBoxFiltrBlaskListText.Checked = True
+                frm.ChBoxManagCompress.Checked = True
+                frm.ButtonExport.PerformClick()
+            End Using
+            Assert.Equal("Dobrý den, posíláme poptávku. ", Scalar(dat1, "SELECT [ZAZNAM JED] FROM [JEDNANI] WHERE [TEMA JED]=?", "Tělo " & mode.ToString()))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub AttachmentsAreNamedAndFiledByTheSettings()
         For Each setting In {"_OUTPZF=1", "_OUTPCJ=1", "_OUTSDATUM=1", "_OUTMESIC=0", "_OUTROK=1"}
             Exec(dat2, "UPDATE [GENERAL] SET [TEXT1]=? WHERE [KEY1]=?", setting.Split("="c)(1), setting.Split("="c)(0))
