@@ -13,12 +13,13 @@ namespace PrileRa
         {
             try
             {
-                string requestUriString = Path.Combine("ftp://", FtpServer, FtpPath, FileName).Replace(    Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar);
+                string requestUriString = Path.Combine("ftp://", FtpServer, FtpPath.TrimStart('/', '\\'), FileName).Replace(    Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar);
                 string path = Path.Combine(LocalPath, FileName);
-                WebClient webClient = new WebClient();
-                webClient.Credentials = new NetworkCredential(FtpUser, FtpPass);
-                webClient.UploadFile(requestUriString, path);
-                webClient.Dispose();
+                using (WebClient webClient = new WebClient())
+                {
+                    webClient.Credentials = new NetworkCredential(FtpUser, FtpPass);
+                    webClient.UploadFile(requestUriString, path);
+                }
                 return true;
             }
             catch (System.Exception e)
@@ -34,12 +35,13 @@ namespace PrileRa
             {
                 // Builds the URI the same way as the upload. WebClient overwrites an existing
                 // local file.
-                string requestUriString = Path.Combine("ftp://", FtpServer, FtpPath, FileName).Replace(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar);
+                string requestUriString = Path.Combine("ftp://", FtpServer, FtpPath.TrimStart('/', '\\'), FileName).Replace(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar);
                 string path = Path.Combine(LocalPath, FileName);
-                WebClient webClient = new WebClient();
-                webClient.Credentials = new NetworkCredential(FtpUser, FtpPass);
-                webClient.DownloadFile(requestUriString, path);
-                webClient.Dispose();
+                using (WebClient webClient = new WebClient())
+                {
+                    webClient.Credentials = new NetworkCredential(FtpUser, FtpPass);
+                    webClient.DownloadFile(requestUriString, path);
+                }
                 return true;
             }
             catch (System.Exception e)
@@ -53,7 +55,7 @@ namespace PrileRa
         {
             try
             {
-                string requestUriString = Path.Combine("ftp://", FtpServer, FtpPath, FileName).Replace(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar);
+                string requestUriString = Path.Combine("ftp://", FtpServer, FtpPath.TrimStart('/', '\\'), FileName).Replace(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar);
                 FtpWebRequest ftpWebRequest = (FtpWebRequest)WebRequest.Create(requestUriString);
                 ftpWebRequest.Credentials = new NetworkCredential(FtpUser, FtpPass);
                 // DELE is the raw FTP delete command.
@@ -72,7 +74,7 @@ namespace PrileRa
         {
             try
             {
-                string requestUriString = Path.Combine("ftp://", FtpServer, FtpPath, FileName).Replace(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar);
+                string requestUriString = Path.Combine("ftp://", FtpServer, FtpPath.TrimStart('/', '\\'), FileName).Replace(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar);
                 FtpWebRequest ftpWebRequest = (FtpWebRequest)WebRequest.Create(requestUriString);
                 ftpWebRequest.Credentials = new NetworkCredential(FtpUser, FtpPass);
                 ftpWebRequest.Method = "RENAME";
@@ -95,23 +97,21 @@ namespace PrileRa
             try
             {
                 // Without a file name, the URI points at the folder itself.
-                string requestUriString = Path.Combine("ftp://", FtpServer, FtpPath).Replace(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar);
+                string requestUriString = Path.Combine("ftp://", FtpServer, FtpPath.TrimStart('/', '\\')).Replace(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar);
                 FtpWebRequest ftpWebRequest = (FtpWebRequest)WebRequest.Create(requestUriString);
                 ftpWebRequest.Credentials = new NetworkCredential(FtpUser, FtpPass);
                 ftpWebRequest.Method = "NLST";
-                FtpWebResponse ftpWebResponse = (FtpWebResponse)ftpWebRequest.GetResponse();
-                Stream responseStream = ftpWebResponse.GetResponseStream();
-                StreamReader streamReader = new StreamReader(responseStream);
+                using (FtpWebResponse ftpWebResponse = (FtpWebResponse)ftpWebRequest.GetResponse())
+                using (StreamReader streamReader = new StreamReader(ftpWebResponse.GetResponseStream()))
+                {
+                    var returns = new List<string>();
 
-                var returns = new List<string>();
+                    // The loop stops at the first empty line, so the listing ends there.
+                    for (string text = streamReader.ReadLine(); !string.IsNullOrEmpty(text); text = streamReader.ReadLine())
+                        returns.Add(GetFileNameFromPath(text));
 
-                // The loop stops at the first empty line, so the listing ends there.
-                for (string text = streamReader.ReadLine(); !string.IsNullOrEmpty(text); text = streamReader.ReadLine())
-                    returns.Add(GetFileNameFromPath(text));
-
-                streamReader.Close();
-                ftpWebResponse.Close();
-                return returns;
+                    return returns;
+                }
             }
             catch (System.Exception e)
             {

@@ -37,8 +37,9 @@ namespace PrileRa
 
         public int ReadLineToInt()
         {
-            // Returns -1 for empty input or any non-digit character, including a leading sign.
-            string line = Console.ReadLine(); if (!String.IsNullOrEmpty(line) && line.All(Char.IsDigit)) return Convert.ToInt32(line); else return -1;
+            // Returns -1 for empty input, any character but 0-9 (a leading sign too) or a number
+            // past the int range.
+            string line = Console.ReadLine(); if (!String.IsNullOrEmpty(line) && line.All(c => c >= '0' && c <= '9') && int.TryParse(line, out int value)) return value; else return -1;
         }
 
         public void Add(string Val)

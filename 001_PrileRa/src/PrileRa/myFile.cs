@@ -51,16 +51,17 @@ namespace PrileRa
             }
             catch (Exception e) { logWrite.Add(EnumlogWriteType.error, e, _pathfile); return 0; }
         }
-        public static void FileRename(string _pathfileOLD, string _pathfileNEW)
+        public static bool FileRename(string _pathfileOLD, string _pathfileNEW)
         {
             try
             {
                 // File.Move refuses to overwrite, so an existing target is deleted first; if that
-                // delete fails, the move then throws and is only logged.
+                // delete fails, the move then throws, is logged and gives false.
                 if (File.Exists(_pathfileNEW)) FileDelete(_pathfileNEW);
                 File.Move(_pathfileOLD, _pathfileNEW);
+                return true;
             }
-            catch (Exception e) { logWrite.Add(EnumlogWriteType.error, e, _pathfileOLD, _pathfileNEW); }
+            catch (Exception e) { logWrite.Add(EnumlogWriteType.error, e, _pathfileOLD, _pathfileNEW); return false; }
         }
         /// <summary>
         /// smazat zadany file

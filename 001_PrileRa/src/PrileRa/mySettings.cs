@@ -114,12 +114,13 @@ namespace PrileRa
                 // its own members.
                 var ser = new XmlSerializer(xml.GetType());
                 // UTF-8 without a byte-order mark, matching how readFile reads it back.
-                var writer = new StreamWriter(_FullPathFile, false, new UTF8Encoding(false));
-                ser.Serialize(writer, xml);
+                using (var writer = new StreamWriter(_FullPathFile, false, new UTF8Encoding(false)))
+                {
+                    ser.Serialize(writer, xml);
 
-                writer.Flush();
-                writer.Close();
-                
+                    writer.Flush();
+                    writer.Close();
+                }
 
             }
             catch (Exception e)
@@ -133,21 +134,20 @@ namespace PrileRa
             try
             {
                 var ser = new XmlSerializer(xml.GetType());
-                StreamReader reader = readFile(_FullPathFile);
                 // The file is parsed twice so xml and xmlS are independent objects; editing xml
                 // leaves xmlS as the on-disk state.
-                xml = (T)ser.Deserialize(reader);
-                reader.Close();
+                using (StreamReader reader = readFile(_FullPathFile))
+                    xml = (T)ser.Deserialize(reader);
 
-                reader = readFile(_FullPathFile);
-                xmlS = (T)ser.Deserialize(reader);
-                reader.Close();
-                reader.Dispose();
+                using (StreamReader reader = readFile(_FullPathFile))
+                    xmlS = (T)ser.Deserialize(reader);
 
             }
             catch (Exception e)
             {
                 logWrite.Add(EnumlogWriteType.error, e.Message);
+                // A file that cannot be read is not overwritten with the defaults on finalize.
+                _flagSaveOnEnd = false;
             }
         }
 

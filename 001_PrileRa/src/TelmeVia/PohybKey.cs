@@ -86,7 +86,7 @@ namespace TelmeVia
                     if (!String.IsNullOrEmpty(_PohybKeyFull))
                     {
                         // je výdejka
-                        _SmerPohyb = _PohybKeyFull.StartsWith(Vydej.ToString()) ? 0 : 1;
+                        _SmerPohyb = _PohybKeyFull.StartsWith(Vydej.ToString(), StringComparison.OrdinalIgnoreCase) ? 0 : 1;
                         // id skladu
                         _SkladID = _PohybKeyFull.Substring(1, 5).Trim();
                         // rok pohybu

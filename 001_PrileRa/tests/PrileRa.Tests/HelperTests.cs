@@ -64,8 +64,11 @@ namespace PrileRa.Tests
             var old = Console.In;
             try
             {
-                Console.SetIn(new StringReader("42\n-1\n\n"));
+                Console.SetIn(new StringReader("42\n-1\n\n99999999999\n\u0661\u0662\n"));
                 Assert.Equal(42, args.ReadLineToInt());
+                Assert.Equal(-1, args.ReadLineToInt());
+                Assert.Equal(-1, args.ReadLineToInt());
+                // Past the int range, and digits of another script.
                 Assert.Equal(-1, args.ReadLineToInt());
                 Assert.Equal(-1, args.ReadLineToInt());
             }

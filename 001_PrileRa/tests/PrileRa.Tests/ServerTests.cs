@@ -68,6 +68,9 @@ namespace PrileRa.Tests
             Assert.Null(ftpSimple.FilesListFtp(server, "in", "user", "spatne"));
             Assert.False(ftpSimple.UploadFtpFile(server, "in", "user", "spatne", local, "b.txt"));
             Assert.False(ftpSimple.DeleteFtpFile(server, "in", "user", "heslo", "none.txt"));
+            // A folder written with a leading slash.
+            Assert.True(ftpSimple.UploadFtpFile(server, "/in", "user", "heslo", local, "b.txt"));
+            Assert.Equal(new[] { "b.txt" }, ftpSimple.FilesListFtp(server, "/in", "user", "heslo"));
             Assert.Equal("in/x.csv", ftpSimple.CombineFtpPath("in", "x.csv"));
         }
 

@@ -63,6 +63,17 @@ namespace PrileRa.Tests
         }
 
         [Fact]
+        public void UnreadableFileIsNotOverwrittenOnFinalize()
+        {
+            string file = AppFile("Settings-broken.xml");
+            File.WriteAllText(file, "<root><timeOutMinutes>7");
+            var s = new Settings<Settings_Alvovik.root>(true, "broken");
+            typeof(Settings<Settings_Alvovik.root>).GetMethod("Finalize", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(s, null);
+            GC.SuppressFinalize(s);
+            Assert.Equal("<root><timeOutMinutes>7", File.ReadAllText(file));
+        }
+
+        [Fact]
         public void ShoptetCDataRoundTrip()
         {
             File.Delete(AppFile("Settings-shoptet.xml"));
