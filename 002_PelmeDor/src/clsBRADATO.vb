@@ -6,10 +6,11 @@ Imports PrileRa
     Private mDBBackEnd As Integer = 0
     Private mDB1 As OleDbConnection
     Private mDB2 As OleDbConnection
-    Private MSSQLuser = "s4suser"
-    Private MSSQLpass = "<mssql-password>"
-    Private MDWuser = "s4suser"
-    Private MDWpass = "<mdw-password>"
+    ' The database accounts come from the program's settings (PelmeDor.exe.config).
+    Private MSSQLuser = Configuration.ConfigurationManager.AppSettings("MSSQLuser")
+    Private MSSQLpass = Configuration.ConfigurationManager.AppSettings("MSSQLpass")
+    Private MDWuser = Configuration.ConfigurationManager.AppSettings("MDWuser")
+    Private MDWpass = Configuration.ConfigurationManager.AppSettings("MDWpass")
 
     Private Property SatID As Integer
         Get
@@ -241,6 +242,7 @@ Imports PrileRa
                     ' Nalezne první vhodný rozsah podle prioritního umístění a pokud nevyhovuje žádný, tak se vezme první.
                     While reader.Read
                         If reader("SatOK") = 0 Then
+                            reader.Close()
                             Throw New Exception("Pro tento typ dokladu nemáte v této lokalitě přidělenu žádnou číselnou řadu. Nelze tedy generovat nové číslo dokladu.")
                         Else
                             rngFrom = reader("KEY FROM").ToString
@@ -274,6 +276,8 @@ Imports PrileRa
 
         Catch ex As Exception
             logWrite.Add(0, ex.Message, TableName, Field)
+            ' The caller shows the message (e.g. no number range for this satellite) and stops.
+            Throw
         Finally
             cmd = Nothing
             reader = Nothing
@@ -345,7 +349,7 @@ Imports PrileRa
                             new_ID = NewID(maxLike, plenMax)
                         Else ' zvoleny VZOR nevyhovel k začátku existujícího ID, pokračujeme dle pravidla: dfID Like maxLike_vzor; (m.dfID Like m.maxLike_vzor)
                             maxID = myDMax(pTableName, pFromTableDBnumber, pField, "[" & pField & "] Like '" & maxLike_vzor & "*'")
-                            If clsMainFunction.myIsNull(maxLike) Then
+                            If clsMainFunction.myIsNull(maxID) Then
                                 new_ID = New_Like_ID_ID1inYear_rrrr(maxID_Like)
                             Else
                                 new_ID = NewID(maxID, plenMax)
@@ -376,11 +380,21 @@ Imports PrileRa
                     ' Nebyly nastaveny rozsahy pro lokalitu v Command
                     reader.Close()
                     maxLike = myDMax(pTableName, pFromTableDBnumber, pField, "[" & pField & "] Like '" & dfID & "*'")
+                    ' Nové číslo podle stejných pravidel jako pro lokalitu 0 výše.
+                    If String.IsNullOrEmpty(maxLike) Then
+                        new_ID = If(String.IsNullOrEmpty(maxID_Like), NewID(Left(dfID & StrDup(plenMax, "0"), plenMax - 1), plenMax - 1), New_Like_ID_ID1inYear_rrrr(maxID_Like))
+                    ElseIf String.IsNullOrEmpty(maxID_Like) OrElse maxLike Like New_Like_ID_maxID_Like_Make(maxID_Like) Then
+                        new_ID = NewID(maxLike, plenMax)
+                    Else
+                        maxID = myDMax(pTableName, pFromTableDBnumber, pField, "[" & pField & "] Like '" & New_Like_ID_maxID_Like_Make(maxID_Like) & "*'")
+                        new_ID = If(clsMainFunction.myIsNull(maxID), New_Like_ID_ID1inYear_rrrr(maxID_Like), NewID(maxID, plenMax))
+                    End If
                 Else
                     ' Nalezne první vhodný rozsah podle prioritního umístění a pokud nevyhovuje žádný, tak se vezme první.
                     ' Byl nastaven rozsah v Command
                     While reader.Read
                         If reader("SatOK") = 0 Then
+                            reader.Close()
                             Throw New Exception("Pro tento typ dokladu nemáte v této lokalitě přidělenu žádnou číselnou řadu. Nelze tedy generovat nové číslo dokladu.")
                         Else
                             maxLike = reader("KEY LIKE").ToString
@@ -393,11 +407,11 @@ Imports PrileRa
                     'Nyní s povedemým rozsahem + daní počáteční sekci ID se hledá posledního ID dokladu v Command
                     'Načtení posledního ID z rozsahu, nebo z příslušného roku
                     maxID = myDMax(pTableName, pFromTableDBnumber, pField, "[" & pField & "]  Like '" & dfID & "*' AND [" & pField & "] Like '" & maxLike & "*'")
-                    If String.IsNullOrEmpty(maxID) Then ' maxID_Like: maxID=maxLike neboli nebyly nastaveny rozsahy pro lokalitu v Command
+                    If String.IsNullOrEmpty(maxID) Then ' v rozsahu zatím není žádný doklad: první číslo rozsahu
                         If String.IsNullOrEmpty(maxID_Like) Then ' maxID_Like = dfID
-                            new_ID = maxID
+                            new_ID = NewID(Left(maxLike & StrDup(plenMax, "0"), plenMax - 1), plenMax - 1)
                         Else
-                            new_ID = maxID
+                            new_ID = New_Like_ID_ID1inYear_rrrr(maxID_Like)
                         End If
                     Else
                         If String.IsNullOrEmpty(maxID_Like) Then ' maxID_Like = dfID
@@ -407,8 +421,8 @@ Imports PrileRa
                             If maxID Like maxLike_vzor Then ' maxID_Like
                                 new_ID = NewID(maxID, plenMax)
                             Else ' zvoleny VZOR nevyhovel k začátku existujícího ID, pokračujeme dle pravidla: dfID Like maxLike_vzor; (m.dfID Like m.maxLike_vzor)
-                                new_ID = myDMax(pTableName, pFromTableDBnumber, pField, "[" & pField & "] Like '" & maxLike_vzor & "*' AND " & pField & " LIKE '" & maxLike & "*'")
-                                If clsMainFunction.myIsNull(maxID) Then
+                                new_ID = myDMax(pTableName, pFromTableDBnumber, pField, "[" & pField & "] Like '" & maxLike_vzor & "*' AND [" & pField & "] LIKE '" & maxLike & "*'")
+                                If clsMainFunction.myIsNull(new_ID) Then
                                     new_ID = New_Like_ID_ID1inYear_rrrr(maxID_Like)
                                     If maxID_Like Like maxLike Then
                                         maxID = maxID_Like
@@ -426,6 +440,8 @@ Imports PrileRa
 
         Catch ex As Exception
             logWrite.Add(0, ex.Message, pTableName, pField, plenMax)
+            ' The caller shows the message and makes no document.
+            Throw
         End Try
         Return new_ID
     End Function
@@ -646,7 +662,8 @@ Imports PrileRa
             Dim reader As OleDbDataReader = cmd.ExecuteReader
             ret = P_Default
             While reader.Read
-                ret = reader("RET").ToString
+                ' An empty (NULL) field keeps the default.
+                If Not IsDBNull(reader("RET")) Then ret = reader("RET").ToString
             End While
             reader.Close()
             cmd = Nothing

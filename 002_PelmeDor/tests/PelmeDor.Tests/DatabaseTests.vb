@@ -50,7 +50,36 @@ Public Class DatabaseTests
         Exec(dat2, "INSERT INTO [RANGE] ([SAT ID],[FILE NAME],[KEY FROM],[KEY TO]) VALUES (3,'JEDNANI',100,149)")
         Assert.Equal("101", Bradato.New_Count_ID("JEDNANI", "[JEDNANI ID]"))
         Exec(dat2, "INSERT INTO [RANGE] ([SAT ID],[FILE NAME],[KEY FROM],[KEY TO]) VALUES (5,'OBJECT',1,99)")
-        Assert.True(String.IsNullOrEmpty(Bradato.New_Count_ID("OBJECT", "[OBJECT ID]")))
+        ' Only another satellite's range: the caller gets the message for the user.
+        Assert.Contains("číselnou řadu", Assert.Throws(Of Exception)(Function() Bradato.New_Count_ID("OBJECT", "[OBJECT ID]")).Message)
+    End Sub
+
+    <Fact>
+    Public Sub NewLikeIdStartsTheYearAfterAnOldNumberAndInASatelliteRange()
+        Dim dir = AccessFolder()
+        Dim dat1 = dir & "bradato-dat1.mdb", dat2 = dir & "bradato-dat2.mdb"
+        Dim first = "N-" & Year & "-0001"
+        Exec(dat2, "INSERT INTO [UZIV] ([UZIV ID]) VALUES (?)", "JAN")
+        Exec(dat1, "INSERT INTO [GENERAL] ([USERNAME],[KEY1],[KEY2],[TEXT1],[TEXT5]) VALUES ('_RANGE','0','NABIDKA','N-*','N-rrrr-0001')")
+        Exec(dat1, "INSERT INTO [NABIDKA] ([NABID ID]) VALUES ('N-2020-0042')")
+        Exec(dat2, "INSERT INTO [LICENCE] VALUES (0,'X')")
+        Assert.True(Login(dir, "jan", ""))
+        Assert.Equal(first, Bradato.New_Like_ID("NABIDKA", 1, "NABID ID", 12))
+        ' Satellite 3 without RANGE rows numbers as satellite 0.
+        Exec(dat2, "UPDATE [LICENCE] SET [SAT ID]=3")
+        Assert.True(Login(dir, "jan", ""))
+        Assert.Equal(first, Bradato.New_Like_ID("NABIDKA", 1, "NABID ID", 12))
+        ' Its own range: an old number in it, then an empty range, with and without the year pattern.
+        Exec(dat2, "INSERT INTO [RANGE] ([SAT ID],[FILE NAME],[KEY LIKE]) VALUES (3,'NABIDKA','N-')")
+        Assert.True(Login(dir, "jan", ""))
+        Assert.Equal(first, Bradato.New_Like_ID("NABIDKA", 1, "NABID ID", 12))
+        Exec(dat1, "DELETE FROM [NABIDKA]")
+        Assert.Equal(first, Bradato.New_Like_ID("NABIDKA", 1, "NABID ID", 12))
+        Exec(dat1, "UPDATE [GENERAL] SET [TEXT5]=NULL")
+        Assert.Equal("N-000000001", Bradato.New_Like_ID("NABIDKA", 1, "NABID ID", 12))
+        ' Only another satellite's range: the caller gets the message for the user.
+        Exec(dat2, "UPDATE [RANGE] SET [SAT ID]=5")
+        Assert.Contains("číselnou řadu", Assert.Throws(Of Exception)(Function() Bradato.New_Like_ID("NABIDKA", 1, "NABID ID", 12)).Message)
     End Sub
 
     <Fact>
