@@ -294,10 +294,10 @@ Public Class FrmExportEmail
     ''' company or a new one.
     ''' </summary>
     Private Sub ComboExistFirmaID_Leave(sender As Object, e As EventArgs) Handles ComboExistFirmaID.Leave
-        Dim vListViewItem As ListViewItem = LVKontakt.Items(LVKontakt.FocusedItem.Index)
-
         Dim vFind As Boolean = False
         Try
+            Dim vListViewItem As ListViewItem = LVKontakt.Items(LVKontakt.FocusedItem.Index)
+
             If Not myIsNull(ComboExistFirmaID.Text) Then
 
                 For Each vItem As String In ComboExistFirmaID.Items
@@ -898,7 +898,7 @@ Public Class FrmExportEmail
                     ' unchecked.
                     If Not LbDupl.Visible Or ChIgnorDupl.Checked = True Then
                         '''''''''''''''''' vSELECT jeden řádek LVKontakt''''''''''''''''''''''''''''''''
-                        vKontakt.DoplneniDoBRADATO(vSman_ID, vINXLVKontakt, vSelectItem)
+                        If Not vKontakt.DoplneniDoBRADATO(vSman_ID, vINXLVKontakt, vSelectItem) Then Exit Sub
 
                         Dim vZKAID As String = getValueComboZakazka()
                         Dim vMAkce As String = getValueComboMAkce()
@@ -922,17 +922,16 @@ Public Class FrmExportEmail
                         '''''''''''''''''''' vUPDATE jeden řádek LVKontakt''''''''''''''''''''''''''''''
                         Dim vJINXDuplList As New ArrayList
                         Try
-                            ' SMAN JED is a ';'-separated list. "A;B" plus user C gives "A;B;C".
-                            ' An empty or NULL value splits to one empty entry, giving ";C". If
-                            ' this read fails, the list holds only the current user and the update
-                            ' writes that alone.
+                            ' SMAN JED is a ';'-separated list. "A;B" plus user C gives "A;B;C",
+                            ' an empty or NULL value gives "C". If this read fails, the list holds
+                            ' only the current user and the update writes that alone.
                             Dim vSQL As New OleDbCommand("SELECT [SMAN JED], [DAT ZMENA] FROM JEDNANI WHERE [JEDNANI ID] = ?", Bradato.mDBSwitch(1))
                             vSQL.Parameters.AddWithValue("@p1", DuplJednaniId)
                             Dim vSQLData As OleDbDataReader
                             vSQLData = vSQL.ExecuteReader
                             If vSQLData.HasRows Then
                                 While vSQLData.Read
-                                    vJINXDuplList.AddRange(CStr(vSQLData.Item("SMAN JED").ToString).Split(CChar(";")))
+                                    vJINXDuplList.AddRange(CStr(vSQLData.Item("SMAN JED").ToString).Split({";"c}, StringSplitOptions.RemoveEmptyEntries))
                                 End While
                             End If
                             vSQLData.Close()
@@ -950,7 +949,7 @@ Public Class FrmExportEmail
                             vSQL.Parameters.Add("@p2", OleDbType.VarChar).Value = String.Join(";", vJINXDuplList.ToArray)
                             vSQL.Parameters.AddWithValue("@p3", DuplJednaniId)
 
-                            vSQL.ExecuteReader()
+                            vSQL.ExecuteNonQuery()
                         Catch ex As Exception
                             logWrite.Add(EnumlogWriteType.error, ex.Message)
                             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")

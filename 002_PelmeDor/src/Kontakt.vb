@@ -79,6 +79,7 @@ Public Class Kontakt
             For Each lr As ListViewItem In frm.LVKontakt.Items
 
                 Email = lr.SubItems(1).Text
+                Dim MultiEarlierRows As Boolean = Multi
 
                 frm.LVKontakt.Items(rcd).SubItems(8).Text = "p."       ' platnost dat
 
@@ -145,9 +146,9 @@ Public Class Kontakt
                         frm.LVKontakt.Items(rcd).SubItems(3).Text = reader.Item("PERS ID").ToString
                         frm.LVKontakt.Items(rcd).SubItems(4).Text = reader.Item("PRIJMENI PERS").ToString & " " & reader.Item("JMENO PERS").ToString
                     Loop
-                    ' Multi is shared by all rows, so a single person match clears it here,
-                    ' including a value set in step 1 or for an earlier row.
-                    If myCounter = 1 Then Multi = False
+                    ' A single person match clears a value set in step 1 for this row; one set for
+                    ' an earlier row stays.
+                    If myCounter = 1 Then Multi = MultiEarlierRows
                 End If
                 reader.Close()
 
@@ -226,7 +227,9 @@ Public Class Kontakt
                                     vbInformation + vbYesNo, "BRADATO Dotaz...") = MsgBoxResult.Yes Then
 
                                     DBcmdNQ.Connection = Bradato.mDBSwitch(1)
-                                    DBcmdNQ.CommandText = "UPDATE [KONTAKT] SET [EMAIL KON] = '" & SqlText(wEmail) & "', [POZN KON] = [POZN KON] + '" & vbNewLine & SqlText(reader.Item("EMAIL KON").ToString) & "' WHERE [FIRMA ID] = '" & SqlText(wFirmaID) & "'"
+                                    DBcmdNQ.CommandText = "UPDATE [KONTAKT] SET [EMAIL KON] = '" & SqlText(wEmail) & "', [POZN KON] = ? WHERE [FIRMA ID] = '" & SqlText(wFirmaID) & "'"
+                                    ' Joined here, so an empty (NULL) note still gets the old address.
+                                    DBcmdNQ.Parameters.AddWithValue("@p1", reader.Item("POZN KON").ToString & vbNewLine & reader.Item("EMAIL KON").ToString)
                                     DBcmdNQ.ExecuteNonQuery()
                                     Bradato.DeltaRec("U", wFirmaID, "KONTAKT")
 
@@ -264,7 +267,7 @@ Public Class Kontakt
                                 DBcmdNQ.Connection = Bradato.mDBSwitch(1)
                                 DBcmdNQ.CommandText = "UPDATE [KON OSOBA] SET [EMAIL PERS] = '" & SqlText(wEmail) & "' WHERE [FIRMA ID] = '" & SqlText(wFirmaID) & "' AND [PERS ID]=" & CInt(wPersID)
                                 DBcmdNQ.ExecuteNonQuery()
-                                Bradato.DeltaRec("U", Bradato.IDKonOsoba(wFirmaID, wPersID), "KONTAKT")
+                                Bradato.DeltaRec("U", Bradato.IDKonOsoba(wFirmaID, wPersID), "KON OSOBA")
 
                             End If
 
@@ -274,9 +277,10 @@ Public Class Kontakt
                                     vbInformation + vbYesNo, "BRADATO Dotaz...") = MsgBoxResult.Yes Then
 
                                     DBcmdNQ.Connection = Bradato.mDBSwitch(1)
-                                    DBcmdNQ.CommandText = "UPDATE [KON OSOBA] SET [EMAIL PERS] = '" & SqlText(wEmail) & "', [POZN PERS] = [POZN PERS] + '" & vbNewLine & SqlText(reader.Item("EMAIL PERS").ToString) & "' WHERE [FIRMA ID] = '" & SqlText(wFirmaID) & "' AND [PERS ID]=" & CInt(wPersID)
+                                    DBcmdNQ.CommandText = "UPDATE [KON OSOBA] SET [EMAIL PERS] = '" & SqlText(wEmail) & "', [POZN PERS] = ? WHERE [FIRMA ID] = '" & SqlText(wFirmaID) & "' AND [PERS ID]=" & CInt(wPersID)
+                                    DBcmdNQ.Parameters.AddWithValue("@p1", reader.Item("POZN PERS").ToString & vbNewLine & reader.Item("EMAIL PERS").ToString)
                                     DBcmdNQ.ExecuteNonQuery()
-                                    Bradato.DeltaRec("U", Bradato.IDKonOsoba(wFirmaID, wPersID), "KONTAKT")
+                                    Bradato.DeltaRec("U", Bradato.IDKonOsoba(wFirmaID, wPersID), "KON OSOBA")
 
                                 End If
                             End If
@@ -304,9 +308,10 @@ Public Class Kontakt
             ElseIf myIsNull(wFirmaID) And myIsNull(wPersID) And Not myIsNull(wFirmaNAP) And (Not myIsNull(wPersonJmeno) Or Not myIsNull(wPersonPrijmeni)) Then
 
                 ' Case 4: new company name together with a person name. The company row is created
-                ' first, without e-mail or phone, so the person can be added under it. Column 5
-                ' becomes the FIRMA ID and the person carries the e-mail.
-                Call DoplneniDoBRADATO_NewFirma("", wFirmaNAP, "")
+                ' first, without e-mail or phone, so the person can be added under it; if that
+                ' fails, no person is added and False is returned. Column 5 becomes the FIRMA ID and
+                ' the person carries the e-mail.
+                If Not DoplneniDoBRADATO_NewFirma("", wFirmaNAP, "") Then Return False
                 Call DoplneniDoBRADATO_NewOsoba(wEmail, wFirmaNAP, retPersID, wPersonJmeno, wPersonPrijmeni, wPersonTitul, wPersonTelefon)
                 retFirmaID = wFirmaNAP
                 retPersID = retPersID
@@ -314,7 +319,7 @@ Public Class Kontakt
             ElseIf myIsNull(wFirmaID) And myIsNull(wPersID) And Not myIsNull(wFirmaNAP) And myIsNull(wPersonJmeno) And myIsNull(wPersonPrijmeni) Then
 
                 ' Case 5: new company only. The company row gets the e-mail and the phone.
-                Call DoplneniDoBRADATO_NewFirma(wEmail, wFirmaNAP, wPersonTelefon)
+                If Not DoplneniDoBRADATO_NewFirma(wEmail, wFirmaNAP, wPersonTelefon) Then Return False
                 retFirmaID = wFirmaNAP
                 retPersID = -1
 
@@ -367,13 +372,14 @@ Public Class Kontakt
 
             End If
 
-            reader.Close()
             DBcmd = Nothing
 
         Catch ex As Exception
             PrileRa.logWrite.Add(0, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
             Ret = False
+        Finally
+            If reader IsNot Nothing Then reader.Close()
         End Try
 
         Return Ret

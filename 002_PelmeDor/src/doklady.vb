@@ -43,11 +43,12 @@ Public Class Doklady
             Dim _obdazo As New obdazo(_frm)
             _obdazo.POBJ()
             _obdazo.Dispose()
+            Return True
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try
-        Return True
+        Return False
     End Function
     Public Function pObj() As Boolean
         Dim doklad_ID As String
@@ -84,13 +85,12 @@ Public Class Doklady
             cmd.Dispose()
 
             PublicVars.Bradato.DeltaRec("A", doklad_ID, "ORDR")
-            ' This is set before the item lines are written. addPol handles its own errors, so a
-            ' failed line still leaves this ID and a True result.
+            ' This is set before the item lines are written. addPol shows its own errors, and a
+            ' failed line gives a False result.
             newDokladID = doklad_ID
             Dim _poznMaterial As String = ""
             ObjC.Uloz("ORDR", doklad_ID, retFirmaID, _poznMaterial)
-            addPol("ORDR", doklad_ID)
-            _OK = True
+            _OK = addPol("ORDR", doklad_ID)
 
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
@@ -132,8 +132,7 @@ Public Class Doklady
 
             Dim _poznMaterial As String = ""
             ObjC.Uloz("NABIDKA", doklad_ID, retFirmaID, _poznMaterial)
-            addPol("NABIDKA", doklad_ID)
-            _OK = True
+            _OK = addPol("NABIDKA", doklad_ID)
 
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
@@ -151,7 +150,7 @@ Public Class Doklady
             If Not kontakt.CheckLogicFill(_frm.LVKontakt) Then Exit Function
             For Each it As ListViewItem In _frm.LVKontakt.Items
                 ' Only checked rows are written. Every row receives the same two ID fields.
-                If it.Checked Then kontakt.DoplneniDoBRADATO(retFirmaID, retPersID, it)
+                If it.Checked AndAlso Not kontakt.DoplneniDoBRADATO(retFirmaID, retPersID, it) Then Exit Function
             Next
             retVal = True
         Catch ex As Exception
@@ -161,7 +160,7 @@ Public Class Doklady
         CheckFirst = retVal
     End Function
 
-    Private Sub addPol(ByVal pTableID As String, ByVal pDokladID As String)
+    Private Function addPol(ByVal pTableID As String, ByVal pDokladID As String) As Boolean
         ' Positions are numbered from 1 and written as three-digit text, e.g. 7 becomes "007".
         ' From 1000 on they have four digits.
         Dim poz As Int16 = 1
@@ -197,9 +196,11 @@ Public Class Doklady
 
                 cmd.Dispose()
             End If
+            Return True
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
-    End Sub
+        Return False
+    End Function
 End Class

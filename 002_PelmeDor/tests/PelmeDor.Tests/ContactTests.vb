@@ -13,6 +13,7 @@ Public Class ContactTests
         Exec(dat1, "INSERT INTO [KONTAKT] ([FIRMA ID],[EMAIL KON]) VALUES ('DUP1','obchod@dup.cz')")
         Exec(dat1, "INSERT INTO [KONTAKT] ([FIRMA ID],[EMAIL KON]) VALUES ('DUP2','obchod@dup.cz')")
         Exec(dat1, "INSERT INTO [KON OSOBA] ([FIRMA ID],[PERS ID],[JMENO PERS],[PRIJMENI PERS],[EMAIL PERS],[POZN PERS]) VALUES ('FIRMA',1,'Jana','Nová','jana@firma.cz','p')")
+        Exec(dat1, "INSERT INTO [KON OSOBA] ([FIRMA ID],[PERS ID],[PRIJMENI PERS]) VALUES ('PRAZDNA',1,'Bez')")
         Assert.True(Login(dir, "jan", ""))
     End Sub
 
@@ -37,6 +38,13 @@ Public Class ContactTests
             Assert.Equal("Nová Jana", frm.LVKontakt.Items(1).SubItems(4).Text)
             Assert.Equal({"Bylo nalezeno více firem nebo osob." & vbNewLine & "Vybete firmu a osobu ručně."}, boxes.Texts)
         End Using
+        ' Several companies on an earlier row still warn when a later row finds one person.
+        GlobalMyMail.mailEmailAddress.Clear()
+        GlobalMyMail.mailEmailAddress.AddRange({"obchod@dup.cz", "jana@firma.cz"})
+        Using boxes As New MessageBoxes, frm As New FrmExportEmail
+            Call New mailLoadToForm().toForm(frm)
+            Assert.Equal(1, boxes.Texts.Count)
+        End Using
     End Sub
 
     <Fact>
@@ -59,8 +67,15 @@ Public Class ContactTests
             Assert.Equal({"NOVA", "1"}, {firma, CStr(pers)})
             Assert.True(k.DoplneniDoBRADATO(firma, pers, Row("info@jina.cz", "", "", "", "JINA2", "", "", "", "555")))
             Assert.Equal({"JINA2", "-1"}, {firma, CStr(pers)})
-            Assert.Equal(3, boxes.Texts.Count)
+            ' A person's address written, then replaced; a company address replaced with no note yet.
+            Assert.True(k.DoplneniDoBRADATO(firma, pers, Row("bez@prazdna.cz", "PRAZDNA", "1")))
+            Assert.True(k.DoplneniDoBRADATO(firma, pers, Row("bez2@prazdna.cz", "PRAZDNA", "1")))
+            Assert.True(k.DoplneniDoBRADATO(firma, pers, Row("nakup@dup.cz", "DUP1")))
+            Assert.Equal(6, boxes.Texts.Count)
         End Using
+        Assert.Equal("bez2@prazdna.cz|" & vbNewLine & "bez@prazdna.cz", Scalar(dat1, "SELECT [EMAIL PERS] || '|' || [POZN PERS] FROM [KON OSOBA] WHERE [FIRMA ID]='PRAZDNA'"))
+        Assert.Equal("nakup@dup.cz|" & vbNewLine & "obchod@dup.cz", Scalar(dat1, "SELECT [EMAIL KON] || '|' || [POZN KON] FROM [KONTAKT] WHERE [FIRMA ID]='DUP1'"))
+        Assert.Equal(3L, Scalar(dat2, "SELECT COUNT(*) FROM [DELTA] WHERE [AKCE]='U' AND [FILE NAME]='KON OSOBA'"))
         Assert.Equal("x@prazdna.cz", Scalar(dat1, "SELECT [EMAIL KON] FROM [KONTAKT] WHERE [FIRMA ID]='PRAZDNA'"))
         Assert.Equal("novy@firma.cz|pozn" & vbNewLine & "info@firma.cz", Scalar(dat1, "SELECT [EMAIL KON] || '|' || [POZN KON] FROM [KONTAKT] WHERE [FIRMA ID]='FIRMA'"))
         Assert.Equal("jana2@firma.cz|p" & vbNewLine & "jana@firma.cz", Scalar(dat1, "SELECT [EMAIL PERS] || '|' || [POZN PERS] FROM [KON OSOBA] WHERE [PERS ID]=1"))
@@ -68,7 +83,7 @@ Public Class ContactTests
         Assert.Equal(1L, Scalar(dat1, "SELECT COUNT(*) FROM [KONTAKT] WHERE [FIRMA ID]='NOVA' AND [EMAIL KON]=''"))
         Assert.Equal("eva@nova.cz", Scalar(dat1, "SELECT [EMAIL PERS] FROM [KON OSOBA] WHERE [FIRMA ID]='NOVA' AND [PERS ID]=1"))
         Assert.Equal("info@jina.cz|555", Scalar(dat1, "SELECT [EMAIL KON] || '|' || [TEL KON] FROM [KONTAKT] WHERE [FIRMA ID]='JINA2'"))
-        Assert.Equal(3L, Scalar(dat2, "SELECT COUNT(*) FROM [DELTA] WHERE [AKCE]='U'"))
+        Assert.Equal(6L, Scalar(dat2, "SELECT COUNT(*) FROM [DELTA] WHERE [AKCE]='U'"))
         Assert.Equal(4L, Scalar(dat2, "SELECT COUNT(*) FROM [DELTA] WHERE [AKCE]='A'"))
     End Sub
 End Class
