@@ -181,7 +181,7 @@ Module ExportModules
 
         Try
             If clsMainFunction.myIsNull(InputStr) = True Then
-                result = 1
+                result = ""
             Else
 
                 Dim tmpTxt As String, StrLength As Integer = 0
@@ -271,7 +271,7 @@ Module ExportModules
             If readerSearch.HasRows Then
                 Do While readerSearch.Read
                     DuplJednaniId = readerSearch("JEDNANI ID").ToString
-                    GoTo LV
+                    Exit Do
                 Loop
             End If
 

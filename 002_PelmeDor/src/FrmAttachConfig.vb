@@ -53,6 +53,10 @@ Public Class FrmAttachConfig
                 ' The list box index is used as the index into AttachPaths.item, so the box must
                 ' list the items in their stored order.
                 cfgXML.xml.BRADATO.AttachPaths.item.RemoveAt(LBAttachPaths.SelectedIndex)
+                ' The chosen index keeps naming the same folder; a deleted choice falls back to the default.
+                With cfgXML.xml.BRADATO.AttachPaths
+                    If .Inx = LBAttachPaths.SelectedIndex Then .Inx = -99 Else If .Inx > LBAttachPaths.SelectedIndex Then .Inx -= 1
+                End With
                 cfgXML.Save()
                 xml_settings.Settings_BRADATOAttach_Paths_GetToListBox(LBAttachPaths)
             Else

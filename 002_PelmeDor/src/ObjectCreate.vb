@@ -29,12 +29,12 @@ Public Class ObjectCreate
         Try
 
             Dim pBRADATOPath As String = RootObject_Get(_frm.LabelBRADATOPath.Text)
-            Dim PZF = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTPZF", "")
-            Dim SZF = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTSZF", "")
-            Dim PDATUM = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTPDATUM", "")
-            Dim SDATUM = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTSDATUM", "")
-            Dim PCJ = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTPCJ", "")
-            Dim SCJ = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTSCJ", "")
+            Dim PZF = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTPZF", False)
+            Dim SZF = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTSZF", False)
+            Dim PDATUM = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTPDATUM", False)
+            Dim SDATUM = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTSDATUM", False)
+            Dim PCJ = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTPCJ", False)
+            Dim SCJ = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTSCJ", False)
             Dim MESIC = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTMESIC", False)
             Dim ROK = PublicVars.Bradato.General_All1_Load("TEXT1", PublicVars.globalBRADATOLogedUserID, "_OUTROK", False)
             Dim PCut = CBool(PublicVars.Bradato.General_All1_Load("LOG1", PublicVars.globalBRADATOLogedUserID, "_PRILCUT", False))
@@ -249,7 +249,7 @@ Public Class ObjectCreate
             If pflagWithFixFCesta Then
                 If myIsNull(pRootObject) Then
                     pFCesta = "!" & pFCesta
-                ElseIf UCase(pFCesta) Like UCase(pRootObject & "*") Then
+                ElseIf UCase(pFCesta).StartsWith(UCase(pRootObject)) Then
                     pFCesta = Mid(pFCesta, Len(pRootObject) + 1)
                 Else
                     pFCesta = "!" & pFCesta

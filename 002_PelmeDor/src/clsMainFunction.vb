@@ -97,7 +97,7 @@ Public Class clsMainFunction
         Exit Function
 ErrorTrap:
         MsgBox(Err.Number & ", " & Err.Description, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
-        Resume Next
+        RootObject_Get = ""
     End Function
 
 End Class

@@ -371,6 +371,8 @@ Public Class mailLoadToForm
                     ikona.Dispose()
                 Catch ex As Exception
                     logWrite.Add(EnumlogWriteType.error, {"načtení ikony", ex.Message})
+                    ' The plain icon keeps the image indexes in step with the items.
+                    ilAttach.Images.Add(attachment.File, My.Resources.if_file_173011)
                 End Try
 seIF:
                 lvAttach.Items.Add(AttacheNameShort(attachment.File))

@@ -62,7 +62,7 @@ Class mailLoad_Outlook
                         ' Every recipient is added, CC and BCC included, with no check for
                         ' duplicates.
                         MSUserID123 = GetRecipientAddress(myMailReceip)
-                        GlobalMyMail.mailEmailAddress.Add(MSUserID123)
+                        If MSUserID123 IsNot Nothing Then GlobalMyMail.mailEmailAddress.Add(MSUserID123)
 
                     Next myMailReceip
             End Select
@@ -106,9 +106,12 @@ Class mailLoad_Outlook
         Const PR_SMTP_ADDRESS As String = "http://schemas.microsoft.com/mapi/proptag/0x39FE001E"
         Dim pa As PropertyAccessor = recip.PropertyAccessor
 
-        ' GetProperty raises an error when the property is missing, which ends the recipient loop
-        ' in getEmails at that recipient.
-        Return pa.GetProperty(PR_SMTP_ADDRESS)
+        ' GetProperty raises an error when the property is missing; such a recipient is left out.
+        Try
+            Return pa.GetProperty(PR_SMTP_ADDRESS)
+        Catch ex As System.Exception
+            Return Nothing
+        End Try
     End Function
 
 
@@ -145,7 +148,12 @@ Class mailLoad_Outlook
                 OneAttach.inBody = False
                 OneAttach.Size = MyMailattach1.Size
                 Dim MyMailpa As PropertyAccessor = MyMailattach1.PropertyAccessor
-                attachDisposition = MyMailpa.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x3712001F")
+                ' GetProperty raises an error for an attachment without a content ID.
+                Try
+                    attachDisposition = MyMailpa.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x3712001F")
+                Catch ex As System.Exception
+                    attachDisposition = Nothing
+                End Try
                 'http://schemas.microsoft.com/mapi/proptag/0x3704001F (PR_ATTACH_FILENAME)
                 'http://schemas.microsoft.com/mapi/proptag/0x3707001F (PR_ATTACH_LONG_FILENAME)
                 'http://schemas.microsoft.com/mapi/proptag/0x3001001F (PR_DISPLAY_NAME)

@@ -78,7 +78,8 @@ Namespace Microsoft.Office.Interop.Outlook
                 SaveTo(ms)
                 Size = CInt(ms.Length)
             End Using
-            PropertyAccessor.Values("0x3712001F") = If(entity.ContentId, "")
+            ' As in Outlook, an attachment without a content ID lacks the property.
+            If entity.ContentId IsNot Nothing Then PropertyAccessor.Values("0x3712001F") = entity.ContentId
         End Sub
 
         Private Sub SaveTo(stream As Stream)

@@ -178,7 +178,45 @@ Public Class ExportTests
             Assert.Null(enclOffer)
             Assert.True(System.IO.File.Exists(dir & "2_OBCHOD/POPTAVKY UC/N-1/FRMN-1-2_poptavka-" & DateTime.Now.ToString("yyyyMMdd") & ".pdf"))
             Assert.Equal(Path.Combine("2_OBCHOD\POPTAVKY UC\", "N-1", "*.*"), Scalar(dat2, "SELECT [PATHNAME] FROM [OBJECT] WHERE [REC ID]='N-1'"))
+            ' Naming options never set: the plain name.
+            Exec(dat2, "DELETE FROM [GENERAL] WHERE [KEY1] IN ('_OUTPZF','_OUTSZF','_OUTPDATUM','_OUTSDATUM','_OUTPCJ','_OUTSCJ')")
+            encl = Nothing
+            Call New ObjectCreate(frm).Uloz("JEDNANI", "1235", "FIRMA", encl)
+            Assert.Equal("2_poptavka.pdf", encl)
             Assert.Empty(boxes.Texts)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AttachmentFolderListKeepsTheChosenFolderWhenOneIsDeleted()
+        ' A settings file of its own, so the other tests keep theirs.
+        cfgXML = New Settings(Of Settings_Mail_Icon.XmlSettings)(False, "attach")
+        cfgXML.xml.BRADATO.AttachPaths.item.Clear()
+        cfgXML.xml.BRADATO.AttachPaths.item.AddRange({"/a", "/b", "/c"})
+        cfgXML.xml.BRADATO.AttachPaths.Inx = 2
+        Using frm As New FrmAttachConfig
+            frm.Show()
+            frm.LBAttachPaths.SelectedIndex = 0
+            frm.ButtonPathDel.PerformClick()
+            Assert.Equal("/c", cfgXML.xml.BRADATO.AttachPaths.item(cfgXML.xml.BRADATO.AttachPaths.Inx))
+            frm.LBAttachPaths.SelectedIndex = 1
+            frm.ButtonPathDel.PerformClick()
+            Assert.Equal(-99, cfgXML.xml.BRADATO.AttachPaths.Inx)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExportWindowReportsWhatItCannotReach()
+        Assert.True(Load(Message("Jana Nová <jana@firma.cz>", "Bez výběru")))
+        Using boxes As New MessageBoxes, frm = OpenExportForm()
+            ' Leaving the company box with no contact row focused.
+            frm.LVKontakt.Items.Clear()
+            frm.GetType().GetMethod("ComboExistFirmaID_Leave", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm, EventArgs.Empty})
+            Assert.Single(boxes.Texts)
+            ' The object root with the database closed: one message and no root.
+            Bradato.CloseDB()
+            Assert.Equal("", clsMainFunction.RootObject_Get(globalBRADATOPath))
+            Assert.Equal(2, boxes.Texts.Count)
         End Using
     End Sub
 
@@ -218,7 +256,7 @@ Public Class ExportTests
         Assert.Equal("a b c.d" & vbCrLf & "e", Conv2Manag("a  b" & vbTab & vbTab & "c..d " & vbCrLf & vbCrLf & " e", 0, True))
         Assert.Equal("a b c.d e", Conv2Manag("a  b" & vbTab & vbTab & "c..d " & vbCrLf & vbCrLf & " e"))
         Assert.Equal("a b", Conv2Manag("a   b c", -3))
-        Assert.Equal("1", Conv2Manag(""))
+        Assert.Equal("", Conv2Manag(""))
         globalBRADATOLogedUserID = "eva"
         Assert.Equal("Hello<sig>x</sig>", blacklistCutter("Hello<sig>x</sig>"))
     End Sub
