@@ -26,9 +26,10 @@ Public Class obdazo
             For Each LvItem As ListViewItem In _frm.lvAttach.Items
                 'XLS
                 strFile = Path.Combine(PublicVars.GlobalMyMail.attachPathTmp, CStr(LvItem.Tag))
-                ' Like matches the whole name, so "*.xls" does not match a .xlsx file.
-                If strFile Like "*.xls" Or strFile Like "*.csv" Then
-                    boXLS = strFile Like "*.xls"
+                ' Like matches the whole name, so "*.xls" does not match a .xlsx file; the case of
+                ' the extension does not matter.
+                If LCase(strFile) Like "*.xls" Or LCase(strFile) Like "*.csv" Then
+                    boXLS = LCase(strFile) Like "*.xls"
                     intCount += 1
                     ' Resets attributes such as read-only on the temporary copy before Excel opens
                     ' it.
@@ -78,9 +79,9 @@ Public Class obdazo
                 oApp.Workbooks.Open(strFile)
             Else
                 ' The CSV is opened as delimited text split on semicolons, using the regional
-                ' settings. Consecutive semicolons count as one, so an empty field does not add a
-                ' column.
-                oApp.Workbooks.OpenText(Filename:=strFile, DataType:=1, TextQualifier:=1, ConsecutiveDelimiter:=True, Tab:=False, Semicolon:=True, Comma:=False, Local:=True)
+                ' settings. An empty field keeps its column, so the fixed columns below stay in
+                ' place.
+                oApp.Workbooks.OpenText(Filename:=strFile, DataType:=1, TextQualifier:=1, ConsecutiveDelimiter:=False, Tab:=False, Semicolon:=True, Comma:=False, Local:=True)
             End If
 
             'Hledám buňku začátku radky
@@ -111,8 +112,9 @@ Public Class obdazo
             ' 15) and is then stored back as a string in the current culture.
             If Not boXLS Then
                 'prevod datumu pokud nepřišel v MS XLS
-                dat1 = DateSerial(Left(dat1, 4), Mid(dat1, 5, 2), Mid(dat1, 7, 2))
-                dat2 = DateSerial(Left(dat2, 4), Mid(dat2, 5, 2), Mid(dat2, 7, 2))
+                ' An empty cell stays empty and is stored as a null date.
+                If dat1 <> "" Then dat1 = DateSerial(Left(dat1, 4), Mid(dat1, 5, 2), Mid(dat1, 7, 2))
+                If dat2 <> "" Then dat2 = DateSerial(Left(dat2, 4), Mid(dat2, 5, 2), Mid(dat2, 7, 2))
             End If
 
             'ted vyhledam řádek začátku pol
@@ -171,6 +173,8 @@ Public Class obdazo
                         Exit Sub
                 End Select
             Else
+                dtrd.Close()
+                cmd.Dispose()
                 boNewORDR = True
             End If
 
@@ -212,11 +216,13 @@ Public Class obdazo
                 PublicVars.Bradato.DeltaRec("U", strORDRID, "ORDR")
             End If
 
-' Each pass reads the row after the previous one. The only exit is a row with empty column A whose
-' column D starts with "Delivery Address".
+' Each pass reads the row after the previous one, up to a row with empty column A whose column D
+' starts with "Delivery Address", or up to the sheet's last used row.
+            Dim intLastLn As Integer = oApp.ActiveCell.SpecialCells(11).Row ' 11 = xlCellTypeLastCell
 Dos:
 
             intLn = intLn + 1
+            If intLn > intLastLn Then GoTo Done
             strCtoID = getValueFromCell(oApp, intLn, "A")
             strMatID = getValueFromCell(oApp, intLn, "B")
             strMatTXT = getValueFromCell(oApp, intLn, "D")
@@ -264,6 +270,8 @@ Dos:
                 dtrd = cmd.ExecuteReader()
 
                 If Not dtrd.HasRows Then
+                    dtrd.Close()
+                    cmd.Dispose()
                     cmd = New OleDb.OleDbCommand("SELECT [MAT ID], [NAZEV MAT], [MJ] FROM CENIK WHERE [MAT ID]=?", PublicVars.Bradato.mDBSwitch(1))
                     cmd.Parameters.AddWithValue("@p1", strMatID)
                     dtrd = cmd.ExecuteReader()

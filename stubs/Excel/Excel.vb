@@ -2,7 +2,8 @@
 ' through its ProgId. Only what obdazo calls: Workbooks.Open (an .xls through ExcelDataReader),
 ' Workbooks.OpenText (delimited text; with ConsecutiveDelimiter a run of delimiters counts as one;
 ' with Local numbers are read in the current culture), Cells(row, column letter or number).Value
-' of the first sheet (numbers as Double, dates as Date, empty cells as Nothing), and Quit.
+' of the first sheet (numbers as Double, dates as Date, empty cells as Nothing),
+' ActiveCell.SpecialCells(11).Row (xlCellTypeLastCell: the sheet's last row), and Quit.
 Imports System.Globalization
 Imports System.IO
 Imports System.Runtime.InteropServices
@@ -29,6 +30,12 @@ Namespace Excel
             Return New Range With {.Value = If(TypeOf value Is DBNull, Nothing, value)}
         End Function
 
+        Public ReadOnly Property ActiveCell As Range
+            Get
+                Return New Range With {.Row = 1, .LastRow = Workbooks.Rows.Count}
+            End Get
+        End Property
+
         Public Sub Quit()
             Workbooks.Rows.Clear()
         End Sub
@@ -36,6 +43,13 @@ Namespace Excel
 
     Public Class Range
         Public Property Value As Object
+        Public Property Row As Integer
+        Friend LastRow As Integer
+
+        ''' <summary>Only type 11, xlCellTypeLastCell: the cell in the sheet's last row.</summary>
+        Public Function SpecialCells(Type As Integer) As Range
+            Return New Range With {.Row = LastRow, .LastRow = LastRow}
+        End Function
     End Class
 
     Public Class Workbooks

@@ -77,4 +77,18 @@ Public Class DocumentTests
         Assert.Equal({"001|1|MAT-100|Šroub M6|ks|5.0", "002|1||X999; Neznámé||1.0", "003|10||Poznámka k dodávce||1.0", "004|1|MAT-100|Šroub M6|ks|5.0", "005|1|M-200|Matice M6|ks|2.5"},
                      Lines(dat1, "SELECT [POZICE] || '|' || [TYP TISK POL] || '|' || IFNULL([MAT ID],'') || '|' || [NAZEV ORDR POL] || '|' || IFNULL([MJ],'') || '|' || [MNOZSTVI] AS x FROM [ORDR POL] ORDER BY [POZICE]"))
     End Sub
+
+    <Fact>
+    Public Sub Customer390ImportsACsvWithEmptyCellsAndNoDeliveryRow()
+        ' Upper-case extension, no order date, an empty cell inside the line, no "Delivery Address" row.
+        Prepare("CZ-390-01", "PO390B.CSV")
+        Dim ordr = "O-" & DateTime.Now.Year & "-0001"
+        Using boxes As New MessageBoxes, frm = OpenExportForm()
+            frm.ContextMenuDoklady_PObj.PerformClick()
+            Assert.Equal("Export objednávky 4500777/[" & ordr & "] byl dokončen!", boxes.Texts(0))
+        End Using
+        Assert.Equal("4500777||" & CStr(New Date(2024, 4, 1)), Scalar(dat1, "SELECT [CIS OBJ] || '|' || IFNULL([DAT ORD],'') || '|' || ([DAT POZAD] || '') FROM [ORDR]"))
+        Assert.Equal({"001|1|M-200|Matice M6|ks|4.0"},
+                     Lines(dat1, "SELECT [POZICE] || '|' || [TYP TISK POL] || '|' || IFNULL([MAT ID],'') || '|' || [NAZEV ORDR POL] || '|' || IFNULL([MJ],'') || '|' || [MNOZSTVI] AS x FROM [ORDR POL] ORDER BY [POZICE]"))
+    End Sub
 End Class
