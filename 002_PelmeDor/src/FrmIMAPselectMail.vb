@@ -76,6 +76,8 @@ Public Class FrmIMAPselectMail
             LoadingShow(False)
 
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
+            LoadingShow(False)
             logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         End Try

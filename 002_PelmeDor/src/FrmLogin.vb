@@ -137,6 +137,8 @@ Public Class FrmLogin
                 Dim xPath As String = CStr(ListBoxBRADATOPath.SelectedItem)
 
                 If System.IO.Directory.Exists(xPath) = True Then
+                    ' A connection left from an earlier failed attempt is closed first.
+                    If Bradato IsNot Nothing Then Bradato.CloseDB()
                     Bradato = New clsBRADATO
                     If Bradato.CurrDB(xPath) = True Then
                         If Bradato.CheckUziv(TextBoxUserName.Text, TextBoxPassword.Text) = True Then
@@ -247,6 +249,8 @@ Public Class FrmLogin
             cfgXML.xml.AutoLogin = CheckBoxAutoLogin.Checked
             cfgXML.Save()
             TimerAutoReset()
+            ' The countdown starts again from the full time.
+            AutoLoginInt = Int(cfgXML.xml.AutoLoginTime) + 1
             TimerAutoLogin.Enabled = CheckBoxAutoLogin.Checked
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)

@@ -129,6 +129,7 @@ Public Class FrmSettings
 
             ' If the picker leaves Tag unset, the box ends up empty.
             txIMAPfolder.Text = CStr(lFrm.Tag)
+            lFrm.Dispose()
 
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
@@ -152,6 +153,7 @@ Public Class FrmSettings
             lFrm.ShowDialog()
 
             txIMAPfolderOut.Text = CStr(lFrm.Tag)
+            lFrm.Dispose()
 
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
@@ -205,17 +207,20 @@ Public Class FrmSettings
 
     Private Sub btnIMAPtests_Click(sender As Object, e As EventArgs) Handles btnIMAPtests.Click
 
-        ' The connection is opened from cfgXML, not from the text boxes. Unsaved edits are tested
-        ' only if a folder picker already copied them into the config.
-        GlobalImapClient.OpenConnection(PublicVars.cfgXML, True)
+        Try
+            ' The connection is opened from cfgXML, not from the text boxes. Unsaved edits are
+            ' tested only if a folder picker already copied them into the config.
+            GlobalImapClient.OpenConnection(PublicVars.cfgXML, True)
 
-        MessageBox.Show(GlobalImapClient.PrintSslConnectionInfo(), "SslConnectionInfo", MessageBoxButtons.OK, MessageBoxIcon.Information)
-        MessageBox.Show(GlobalImapClient.Capabilities(), "Capabilities", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
-
-        ' With True, MailKit logs out cleanly before closing the socket.
-        GlobalImapClient.client.Disconnect(True)
-
+            MessageBox.Show(GlobalImapClient.PrintSslConnectionInfo(), "SslConnectionInfo", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(GlobalImapClient.Capabilities(), "Capabilities", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Catch ex As Exception
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
+        Finally
+            ' With True, MailKit logs out cleanly before closing the socket.
+            GlobalImapClient.client.Disconnect(True)
+        End Try
 
     End Sub
 End Class

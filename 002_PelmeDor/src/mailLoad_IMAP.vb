@@ -59,9 +59,9 @@ Class mailLoad_IMAP
                         attachFilePath = getAttachFilePath(attachPathTmp, attachFileName, attachFileInx)
 
                         Try
-                            Dim stream As Stream = File.Create(attachFilePath)
-                            attachFile.Content.DecodeTo(stream)
-                            stream.Close()
+                            Using stream As Stream = File.Create(attachFilePath)
+                                attachFile.Content.DecodeTo(stream)
+                            End Using
                         Catch ex As Exception
                             logWrite.Add(EnumlogWriteType.error, {ex.Message})
                             MsgBox(ex.Message, , "BRADATO Mail Icon")
