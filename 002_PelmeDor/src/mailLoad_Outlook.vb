@@ -59,8 +59,8 @@ Class mailLoad_Outlook
                 Case PublicVars.EnumEmailTypeInOut.typeOUT
                     'E-mail adress CC a BCC
                     For Each myMailReceip In OneMailOutlook.Recipients
-                        ' Every recipient is added, CC and BCC included, with no check for
-                        ' duplicates.
+                        ' Every recipient with an SMTP address is added, CC and BCC included,
+                        ' with no check for duplicates.
                         MSUserID123 = GetRecipientAddress(myMailReceip)
                         If MSUserID123 IsNot Nothing Then GlobalMyMail.mailEmailAddress.Add(MSUserID123)
 
