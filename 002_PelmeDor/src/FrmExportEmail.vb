@@ -1052,7 +1052,7 @@ Public Class FrmExportEmail
         Try
 
             Select Case Bradato.MainCustomID
-                Case CInt("390")
+                Case 390
                 Case Else
                     ' Exit Try leaves vResult False. No message is shown and the dialog stays
                     ' open.
@@ -1063,7 +1063,7 @@ Public Class FrmExportEmail
                     ' For MainCustomID 390 CheckFirst is skipped and received orders go through
                     ' pObjObdazo.
                     Select Case Bradato.MainCustomID
-                        Case CInt("390")
+                        Case 390
                             vResult = vDoklad.pObjObdazo()
                         Case Else
                             vResult = vDoklad.pObj()

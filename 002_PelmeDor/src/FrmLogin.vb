@@ -79,8 +79,8 @@ Public Class FrmLogin
     Private Sub ButtonBRADATOPathAdd_Click(sender As Object, e As EventArgs) Handles ButtonBRADATOPathAdd.Click
         Try
             TimerAutoReset()
-            FolderBrowserDialogBRADATOPath.Description = "Vyberte platnou cestu k BRADATO datum." & Chr(13) & Chr(10) &
-                "(bradato.ini nebo bradato-dat1.mdb)" & Chr(13) & Chr(10) &
+            FolderBrowserDialogBRADATOPath.Description = "Vyberte platnou cestu k BRADATO datum." & vbCrLf &
+                "(bradato.ini nebo bradato-dat1.mdb)" & vbCrLf &
                 "(při kliknutí na tlačítko 'Zrušit' lze zadat cestu ručně)"
             FolderBrowserDialogBRADATOPath.ShowNewFolderButton = False
             FolderBrowserDialogBRADATOPath.RootFolder = Environment.SpecialFolder.MyComputer
@@ -91,7 +91,7 @@ Public Class FrmLogin
                 ' check below rejects it.
                 If MsgBox("Nevybraly jste žádnou cestu. Chcete zadat cestu ručně?",
                           MsgBoxStyle.Question + MsgBoxStyle.YesNo, "BRADATO Mail Icon") = MsgBoxResult.Yes Then
-                    bradatoPathSelected = InputBox("Zadejte platnou cestu k BRADATO datum." & Chr(13) & Chr(10) & "(bradato.ini nebo bradato-dat1.mdb)")
+                    bradatoPathSelected = InputBox("Zadejte platnou cestu k BRADATO datum." & vbCrLf & "(bradato.ini nebo bradato-dat1.mdb)")
                 End If
             End If
 
@@ -109,7 +109,7 @@ Public Class FrmLogin
                 cfgXML.Save()
                 xml_settings.Settings_BRADATOPath_GetToListBox(ListBoxBRADATOPath)
             Else
-                MsgBox("Nejedná se platnou cestu k BRADATO." & Chr(13) & Chr(10) &
+                MsgBox("Nejedná se platnou cestu k BRADATO." & vbCrLf &
                        "Nebyl nalezen bradato.ini nebo bradato-dat1.mdb.",
                        MsgBoxStyle.Exclamation,
                        "BRADATO Mail Icon")
@@ -221,9 +221,8 @@ Public Class FrmLogin
     End Sub
     Private Sub ListBoxBRADATOPath_KeyUp(sender As Object, e As KeyEventArgs) Handles ListBoxBRADATOPath.KeyUp
         Try
-            Dim KeyCode As Integer = e.KeyValue
-            Select Case KeyCode
-                Case 46 'Delete
+            Select Case e.KeyCode
+                Case Keys.Delete
                     If ListBoxBRADATOPath.Items.Count > 0 Then
                         If MsgBox("Smazat vybranou položku?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "BRADATO Mail Icon") = MsgBoxResult.Yes Then
                             ' The list box index is used directly on the stored path list. This

@@ -53,7 +53,7 @@ Public Class Kontakt
             Return True
 
         Catch ex As Exception
-            PrileRa.logWrite.Add(0, ex.Message)
+            PrileRa.logWrite.Add(PrileRa.EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
             Return False
         End Try
@@ -162,7 +162,7 @@ Public Class Kontakt
             If Multi Then MsgBox("Bylo nalezeno více firem nebo osob." & vbNewLine & "Vybete firmu a osobu ručně.", MsgBoxStyle.Information, "BRADATO Mail Icon")
 
         Catch ex As Exception
-            PrileRa.logWrite.Add(0, ex.Message)
+            PrileRa.logWrite.Add(PrileRa.EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
         Finally
             DBcmd = Nothing
@@ -326,7 +326,7 @@ Public Class Kontakt
             End If
 
         Catch ex As Exception
-            PrileRa.logWrite.Add(0, ex.Message)
+            PrileRa.logWrite.Add(PrileRa.EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
             Ret = False
         Finally
@@ -375,7 +375,7 @@ Public Class Kontakt
             DBcmd = Nothing
 
         Catch ex As Exception
-            PrileRa.logWrite.Add(0, ex.Message)
+            PrileRa.logWrite.Add(PrileRa.EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
             Ret = False
         Finally
@@ -420,7 +420,7 @@ Public Class Kontakt
             Bradato.DeltaRec("A", Bradato.IDKonOsoba(existFirma, CStr(newPersID)), "KON OSOBA")
 
         Catch ex As Exception
-            PrileRa.logWrite.Add(0, ex.Message)
+            PrileRa.logWrite.Add(PrileRa.EnumlogWriteType.error, ex.Message)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "BRADATO Mail Icon")
             Ret = False
         End Try

@@ -89,7 +89,7 @@ Imports PrileRa
 
             Return True
         Catch ex As Exception
-            logWrite.Add(0, "CurrDB", "path: " & S4SPath, "exist: " & IO.File.Exists(S4SPath), "isini: " & mDBBackEnd, srv, dbn, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, "CurrDB", "path: " & S4SPath, "exist: " & IO.File.Exists(S4SPath), "isini: " & mDBBackEnd, srv, dbn, ex.Message)
             MsgBox("CurrDB: " & ex.Message, MsgBoxStyle.OkOnly, "S4S Mail Icon")
             Return False
         End Try
@@ -106,7 +106,7 @@ Imports PrileRa
                 mDB2 = Nothing
             End If
         Catch ex As Exception
-            logWrite.Add(0, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox("CloseDB: " & ex.Message, MsgBoxStyle.OkOnly, "S4S Mail Icon")
         End Try
     End Sub
@@ -125,7 +125,7 @@ Imports PrileRa
                     End Select
             End Select
         Catch ex As Exception
-            logWrite.Add(0, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
             MsgBox("mDBSwitch: " & ex.Message, MsgBoxStyle.OkOnly, "S4S Mail Icon")
         End Try
         Return Nothing
@@ -169,7 +169,7 @@ Imports PrileRa
             cmd.ExecuteNonQuery()
             cmd = Nothing
         Catch ex As Exception
-            logWrite.Add(0, ex.Message, cny)
+            logWrite.Add(EnumlogWriteType.error, ex.Message, cny)
         End Try
     End Sub
 
@@ -275,7 +275,7 @@ Imports PrileRa
             End If
 
         Catch ex As Exception
-            logWrite.Add(0, ex.Message, TableName, Field)
+            logWrite.Add(EnumlogWriteType.error, ex.Message, TableName, Field)
             ' The caller shows the message (e.g. no number range for this satellite) and stops.
             Throw
         Finally
@@ -439,7 +439,7 @@ Imports PrileRa
             End If
 
         Catch ex As Exception
-            logWrite.Add(0, ex.Message, pTableName, pField, plenMax)
+            logWrite.Add(EnumlogWriteType.error, ex.Message, pTableName, pField, plenMax)
             ' The caller shows the message and makes no document.
             Throw
         End Try
@@ -543,7 +543,7 @@ Imports PrileRa
                 End Try
             End If
         Catch ex As Exception
-            logWrite.Add(0, ex.Message, OldID, MAXLEN)
+            logWrite.Add(EnumlogWriteType.error, ex.Message, OldID, MAXLEN)
         End Try
         Return NewID
     End Function
@@ -560,7 +560,7 @@ Imports PrileRa
                 NewID_ErrNID = OldID & "a"
             End If
         Catch ex As Exception
-            logWrite.Add(0, ex.Message, OldID, MAXLEN)
+            logWrite.Add(EnumlogWriteType.error, ex.Message, OldID, MAXLEN)
         End Try
         Return NewID_ErrNID
     End Function
@@ -587,7 +587,7 @@ Imports PrileRa
             reader.Close()
             cmd = Nothing
         Catch ex As Exception
-            logWrite.Add(0, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try
     End Sub
 
@@ -618,7 +618,7 @@ Imports PrileRa
             reader.Close()
             cmd = Nothing
         Catch ex As Exception
-            logWrite.Add(0, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try
         Return ret
     End Function
@@ -668,7 +668,7 @@ Imports PrileRa
             reader.Close()
             cmd = Nothing
         Catch ex As Exception
-            logWrite.Add(0, P_Field, P_User, P_Key1, P_Default, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, P_Field, P_User, P_Key1, P_Default, ex.Message)
             MsgBox("General_All1_Load: " & ex.Message, MsgBoxStyle.OkOnly, "S4S Mail Icon")
         End Try
         Return ret
@@ -699,7 +699,7 @@ Imports PrileRa
             reader.Close()
             cmd = Nothing
         Catch ex As Exception
-            logWrite.Add(0, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try
 
         Return new_ID
@@ -719,7 +719,7 @@ Imports PrileRa
             reader.Close()
             cmd = Nothing
         Catch ex As Exception
-            logWrite.Add(0, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try
         Return ret
     End Function
@@ -747,7 +747,7 @@ Imports PrileRa
                 ret = defVal
             End If
         Catch ex As Exception
-            logWrite.Add(0, ex.Message)
+            logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try
         Return ret
     End Function

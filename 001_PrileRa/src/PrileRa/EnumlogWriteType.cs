@@ -1,7 +1,7 @@
 namespace PrileRa
 {
     /// <summary>
-    /// Log entry kinds; each writes to logs/[prefix-]name.log. The VB program logs errors as 0.
+    /// Log entry kinds; each writes to logs/[prefix-]name.log.
     /// </summary>
     public enum EnumlogWriteType
     {

@@ -58,8 +58,8 @@ namespace TelmeVia
             {
                 return SmerPohyb switch
                 {
-                    0 => Vydej,
-                    1 => Prijem,
+                    VydejInt => Vydej,
+                    PrijemInt => Prijem,
                     _ => '/'
                 };
             }
@@ -67,8 +67,8 @@ namespace TelmeVia
             {
                 _SmerPohyb = value switch
                 {
-                    Vydej => 0,
-                    Prijem => 1,
+                    Vydej => VydejInt,
+                    Prijem => PrijemInt,
                     _ => _SmerPohyb
                 };
             }
@@ -86,11 +86,11 @@ namespace TelmeVia
                     if (!String.IsNullOrEmpty(_PohybKeyFull))
                     {
                         // je výdejka
-                        _SmerPohyb = _PohybKeyFull.StartsWith(Vydej.ToString(), StringComparison.OrdinalIgnoreCase) ? 0 : 1;
+                        _SmerPohyb = _PohybKeyFull.StartsWith(Vydej.ToString(), StringComparison.OrdinalIgnoreCase) ? VydejInt : PrijemInt;
                         // id skladu
                         _SkladID = _PohybKeyFull.Substring(1, 5).Trim();
                         // rok pohybu
-                        _RokPohyb = Convert.ToInt16(_PohybKeyFull.Substring(6, 4)); ;
+                        _RokPohyb = Convert.ToInt16(_PohybKeyFull.Substring(6, 4));
                         // id pohybu
                         _PohybID = _PohybKeyFull.Substring(10);
                     }
@@ -117,7 +117,7 @@ namespace TelmeVia
             {
                 // A direction other than 0 is written as receipt; with no store ID the key is just
                 // the letter.
-                _PohybKeyFull = (_SmerPohyb == 0 ? Vydej : Prijem).ToString();
+                _PohybKeyFull = (_SmerPohyb == VydejInt ? Vydej : Prijem).ToString();
                 if (!String.IsNullOrEmpty(_SkladID))
                 {
                     _PohybKeyFull += _SkladID.PadRight(5, ' ');
