@@ -1,8 +1,5 @@
 namespace PrileRa
 {
-    /// <summary>
-    /// The class name differs from the file name.
-    /// </summary>
     public class Settings_BaseLinker
     {
         public Settings_BaseLinker.root Xml = new Settings_BaseLinker.root();

@@ -45,7 +45,7 @@ namespace PrileRa
         public static void Add(EnumlogWriteType type, params object[] parArr)
         {
 
-            string a = "", b = "", c = "", d = "", e = "";
+            string time = "", callers = "", infoSec = "", text = "", line = "";
             string logPath = Path.Combine(myFile.App_Path(false), "logs");
             if (type == EnumlogWriteType.debug)
             {
@@ -55,8 +55,8 @@ namespace PrileRa
 
             try
             {
-                a = "[" + DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss.fff") + "] ";
-                if (!String.IsNullOrEmpty(InfoSec)) c = "{" + InfoSec + "} ";
+                time = "[" + DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss.fff") + "] ";
+                if (!String.IsNullOrEmpty(InfoSec)) infoSec = "{" + InfoSec + "} ";
 
                 StackTrace stackTrace = new StackTrace();
 
@@ -88,16 +88,16 @@ namespace PrileRa
                                 }
                             }
                         }
-                        b = "(" + methods + ") ";
+                        callers = "(" + methods + ") ";
                         break;
                     default:
                         break;
                 }
 
-                d = string.Join(" | ", parArr);
+                text = string.Join(" | ", parArr);
                 // noNotify entries are marked in the text and added to the error list like errors.
-                if (type == EnumlogWriteType.noNotify) e = a + c + ">> noNotify << " + b + d; else e = a + c + b + d;
-                switch (type) { case EnumlogWriteType.error: case EnumlogWriteType.noNotify: HasError.HasErrorMsgList.Add(new HasError.HasErrorMsgStuct() { Type = type, Text = e }); HasError.flagHasError = true; break; }
+                if (type == EnumlogWriteType.noNotify) line = time + infoSec + ">> noNotify << " + callers + text; else line = time + infoSec + callers + text;
+                switch (type) { case EnumlogWriteType.error: case EnumlogWriteType.noNotify: HasError.HasErrorMsgList.Add(new HasError.HasErrorMsgStuct() { Type = type, Text = line }); HasError.flagHasError = true; break; }
                 // After recording, noNotify is mapped to error, so it lands in the error log file.
                 if (type == EnumlogWriteType.noNotify) type = EnumlogWriteType.error;
 
@@ -140,7 +140,7 @@ namespace PrileRa
                 {
                     using (StreamWriter sr = new StreamWriter(sw))
                     {
-                        sr.WriteLine(e);
+                        sr.WriteLine(line);
                     }
                 }
 
@@ -148,9 +148,9 @@ namespace PrileRa
             catch (Exception ex)
             {
                 Console.WriteLine("logwrite failed: {0}.", ex.Message);
-                // Fallback log file. e is empty if the failure happened before the line was built,
+                // Fallback log file. line is empty if the failure happened before it was built,
                 // and a failure here escapes to the caller.
-                File.AppendAllLines(Path.Combine(logPath, "logwrite-error.log"), new string[] { e, ">>> " + ex.Message });
+                File.AppendAllLines(Path.Combine(logPath, "logwrite-error.log"), new string[] { line, ">>> " + ex.Message });
             }
         }
     }

@@ -81,8 +81,8 @@ namespace PrileRa
                 if (!sw.IsRunning) sw.Start();
                 
                 // Elapsed seconds with two decimals, e.g. "    3.50 - a | b".
-                string xsw = string.Format("    {0:F2} - {1}",sw.Elapsed.TotalSeconds, string.Join(" | ", partext));
-                Console.WriteLine(xsw);
+                string line = string.Format("    {0:F2} - {1}",sw.Elapsed.TotalSeconds, string.Join(" | ", partext));
+                Console.WriteLine(line);
                 logWrite.Add(EnumlogWriteType.time, partext);
             }
             catch (Exception e) { logWrite.Add(EnumlogWriteType.error, e.Message); }
