@@ -8,7 +8,7 @@ Module ExportModules
     ''' succeeded; any error is logged, shown and gives False.
     ''' </summary>
     Function Jednani_New(ByRef Frm As FrmExportEmail, ByVal FirmaID As String, ByVal PersID As Integer,
-                         ByVal typEmailIN As String, ByVal typEmailOUT As String, ByVal ZakazakID As String, ByVal MAkce As String, ByVal OblastID As String) As Boolean
+                         ByVal typEmailIN As String, ByVal typEmailOUT As String, ByVal ZakazkaID As String, ByVal MAkce As String, ByVal OblastID As String) As Boolean
 
         Dim NewID As Long, ObjectID As String = Nothing
 
@@ -36,7 +36,7 @@ Module ExportModules
             myCMD.Parameters.AddWithValue("@p2", FirmaID)
             If PersID > -1 Then myCMD.Parameters.AddWithValue("@p3", PersID) Else myCMD.Parameters.AddWithValue("@p3", DBNull.Value)
             myCMD.Parameters.Add("@p4", OleDb.OleDbType.Date).Value = GlobalMyMail.EmailDatSend
-            myCMD.Parameters.AddWithValue("@p5", IIf(IsNothing(ZakazakID), DBNull.Value, ZakazakID))
+            myCMD.Parameters.AddWithValue("@p5", IIf(IsNothing(ZakazkaID), DBNull.Value, ZakazkaID))
             myCMD.Parameters.AddWithValue("@p6", IIf(IsNothing(MAkce), DBNull.Value, MAkce))
             myCMD.Parameters.AddWithValue("@p7", globalBRADATOSmanIDbyUser)
             '@p8: username + code

@@ -92,8 +92,8 @@ Public Class FrmExportEmail
             ChBoxFLAGREAD.Checked = cfgXML.xml.DefaultValueFLAGREAD
 
             ChBoxSaveHtml.Checked = CBool(Bradato.General_All1_Load("LOG1", globalBRADATOLogedUserID, "_OUTHTML", False))
-            Dim myXX As New mailLoadToForm
-            myXX.toForm(Me)
+            Dim vMailToForm As New mailLoadToForm
+            vMailToForm.toForm(Me)
 
             ' The duplicate check runs once the form is filled. The Leave handlers of the contact
             ' fields run it again.
@@ -193,8 +193,8 @@ Public Class FrmExportEmail
     End Sub
     Private Sub CmdSaveAttachConfig_Click(sender As Object, e As EventArgs) Handles CmdSaveAttachConfig.Click
         Try
-            Dim myXX As New FrmAttachConfig
-            Dim vBoxRes As DialogResult = myXX.ShowDialog()
+            Dim vAttachConfig As New FrmAttachConfig
+            Dim vBoxRes As DialogResult = vAttachConfig.ShowDialog()
 
             ' Any result other than Cancel keeps the index the dialog stored. Cancel sets -99,
             ' which SetAttachPath treats as no choice.
@@ -699,8 +699,8 @@ Public Class FrmExportEmail
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub ComboZakazkaID_OpenSearchForm(sender As Object, e As EventArgs) Handles ComboZakazkaID.OpenSearchForm
-        Dim myXX As ComboBoxMultiColumsFormSearch = New ComboBoxMultiColumsFormSearch(sender)
-        myXX.ShowDialog()
+        Dim vSearchForm As ComboBoxMultiColumsFormSearch = New ComboBoxMultiColumsFormSearch(sender)
+        vSearchForm.ShowDialog()
     End Sub
     Private Sub ComboMAkce_Enter(sender As Object, e As EventArgs) Handles ComboMAkce.Enter
         Try
@@ -862,9 +862,9 @@ Public Class FrmExportEmail
         Dim vTypJedIn As String
         Dim vTypJedOut As String
         Dim vSaveAttachPath As String
-        Dim vSman_ID As String = ""
+        Dim vFirmaID As String = ""
 
-        Dim vINXLVKontakt As Integer = -1
+        Dim vPersID As Integer = -1
 
         ''''''Kontroly
         Dim vKontakt As New Kontakt
@@ -898,7 +898,7 @@ Public Class FrmExportEmail
                     ' unchecked.
                     If Not LbDupl.Visible Or ChIgnorDupl.Checked = True Then
                         '''''''''''''''''' vSELECT jeden řádek LVKontakt''''''''''''''''''''''''''''''''
-                        If Not vKontakt.DoplneniDoBRADATO(vSman_ID, vINXLVKontakt, vSelectItem) Then Exit Sub
+                        If Not vKontakt.DoplneniDoBRADATO(vFirmaID, vPersID, vSelectItem) Then Exit Sub
 
                         Dim vZKAID As String = getValueComboZakazka()
                         Dim vMAkce As String = getValueComboMAkce()
@@ -906,7 +906,7 @@ Public Class FrmExportEmail
 
                         ' A failure throws, which skips the remaining rows and leaves DialogResult
                         ' unset. Rows already processed stay saved.
-                        If Not Jednani_New(Me, vSman_ID, vINXLVKontakt, vTypJedIn, vTypJedOut, vZKAID, vMAkce, vOblast) Then Throw New Exception("Nastala chyba při exportu emailu. Email nebyl pravděpodobně korektně vyexportován.")
+                        If Not Jednani_New(Me, vFirmaID, vPersID, vTypJedIn, vTypJedOut, vZKAID, vMAkce, vOblast) Then Throw New Exception("Nastala chyba při exportu emailu. Email nebyl pravděpodobně korektně vyexportován.")
 
                         Select Case globalMainMode
                             Case EnumMainMode.Outlook
@@ -920,36 +920,36 @@ Public Class FrmExportEmail
                         MessageBox_AutoClosing.ShowA("Zpráva byla exportována do jednání.", "", MessageBoxButtons.OK, MessageBoxIcon.Information, 3000)
                     Else
                         '''''''''''''''''''' vUPDATE jeden řádek LVKontakt''''''''''''''''''''''''''''''
-                        Dim vJINXDuplList As New ArrayList
+                        Dim vSmanJedList As New ArrayList
                         Try
                             ' SMAN JED is a ';'-separated list. "A;B" plus user C gives "A;B;C",
                             ' an empty or NULL value gives "C". If this read fails, the list holds
                             ' only the current user and the update writes that alone.
-                            Dim vSQL As New OleDbCommand("SELECT [SMAN JED], [DAT ZMENA] FROM JEDNANI WHERE [JEDNANI ID] = ?", Bradato.mDBSwitch(1))
-                            vSQL.Parameters.AddWithValue("@p1", DuplJednaniId)
-                            Dim vSQLData As OleDbDataReader
-                            vSQLData = vSQL.ExecuteReader
-                            If vSQLData.HasRows Then
-                                While vSQLData.Read
-                                    vJINXDuplList.AddRange(CStr(vSQLData.Item("SMAN JED").ToString).Split({";"c}, StringSplitOptions.RemoveEmptyEntries))
+                            Dim vCmd As New OleDbCommand("SELECT [SMAN JED], [DAT ZMENA] FROM JEDNANI WHERE [JEDNANI ID] = ?", Bradato.mDBSwitch(1))
+                            vCmd.Parameters.AddWithValue("@p1", DuplJednaniId)
+                            Dim vRData As OleDbDataReader
+                            vRData = vCmd.ExecuteReader
+                            If vRData.HasRows Then
+                                While vRData.Read
+                                    vSmanJedList.AddRange(CStr(vRData.Item("SMAN JED").ToString).Split({";"c}, StringSplitOptions.RemoveEmptyEntries))
                                 End While
                             End If
-                            vSQLData.Close()
-                            vSQL = Nothing
+                            vRData.Close()
+                            vCmd = Nothing
                         Catch ex As Exception
                             logWrite.Add(EnumlogWriteType.error, ex.Message)
                             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
                         End Try
-                        If Not vJINXDuplList.Contains(globalBRADATOSmanIDbyUser) Then vJINXDuplList.Add(globalBRADATOSmanIDbyUser)
+                        If Not vSmanJedList.Contains(globalBRADATOSmanIDbyUser) Then vSmanJedList.Add(globalBRADATOSmanIDbyUser)
 
                         'Update JEDNANI DAT ZMENA, SMAN JED
                         Try
-                            Dim vSQL As New OleDbCommand("UPDATE [JEDNANI] SET [DAT ZMENA] = ?, [SMAN JED] = ? WHERE [JEDNANI ID] = ?", Bradato.mDBSwitch(1))
-                            vSQL.Parameters.Add("@p1", OleDbType.Date).Value = Now()
-                            vSQL.Parameters.Add("@p2", OleDbType.VarChar).Value = String.Join(";", vJINXDuplList.ToArray)
-                            vSQL.Parameters.AddWithValue("@p3", DuplJednaniId)
+                            Dim vCmd As New OleDbCommand("UPDATE [JEDNANI] SET [DAT ZMENA] = ?, [SMAN JED] = ? WHERE [JEDNANI ID] = ?", Bradato.mDBSwitch(1))
+                            vCmd.Parameters.Add("@p1", OleDbType.Date).Value = Now()
+                            vCmd.Parameters.Add("@p2", OleDbType.VarChar).Value = String.Join(";", vSmanJedList.ToArray)
+                            vCmd.Parameters.AddWithValue("@p3", DuplJednaniId)
 
-                            vSQL.ExecuteNonQuery()
+                            vCmd.ExecuteNonQuery()
                         Catch ex As Exception
                             logWrite.Add(EnumlogWriteType.error, ex.Message)
                             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")

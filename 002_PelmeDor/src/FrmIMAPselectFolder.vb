@@ -11,7 +11,7 @@ Public Class FrmIMAPselectFolder
                 Throw New OperationCanceledException("IMAP není připojen.")
             End If
 
-            For Each folder In GlobalImapClient.ListFoldes(Nothing)
+            For Each folder In GlobalImapClient.ListFolders(Nothing)
                 ListBox1.Items.Add(folder.ToString)
             Next
 

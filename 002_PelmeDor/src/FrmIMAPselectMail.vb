@@ -113,21 +113,21 @@ Public Class FrmIMAPselectMail
             End If
             Dim messages As IList(Of IMessageSummary) = GlobalImapClient.GetMessages(0, MailCountReadToShow)
             ' Newest first, whatever order the fetch returned.
-            For Each File1 In messages.OrderByDescending(Function(x) x.Date)
-                Dim NewLine As New ListViewItem(String.Empty)
-                NewLine.Text = File1.Date.ToString("dd.MM.yyyy HH:mm:ss")
+            For Each summary In messages.OrderByDescending(Function(x) x.Date)
+                Dim row As New ListViewItem(String.Empty)
+                row.Text = summary.Date.ToString("dd.MM.yyyy HH:mm:ss")
                 ' This index is what the double-click passes to GetMessage.
-                NewLine.Tag = File1.Index
-                If File1.Envelope.From IsNot Nothing Then
-                    NewLine.SubItems.Add(File1.Envelope.From.ToString)
+                row.Tag = summary.Index
+                If summary.Envelope.From IsNot Nothing Then
+                    row.SubItems.Add(summary.Envelope.From.ToString)
                 Else
-                    NewLine.SubItems.Add(String.Empty)
-                    NewLine.Tag = String.Empty
+                    row.SubItems.Add(String.Empty)
+                    row.Tag = String.Empty
                 End If
 
                 ' NormalizedSubject drops reply and forward prefixes such as "Re:".
-                NewLine.SubItems.Add(File1.NormalizedSubject)
-                ListView1.Items.Add(NewLine)
+                row.SubItems.Add(summary.NormalizedSubject)
+                ListView1.Items.Add(row)
             Next
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)

@@ -14,8 +14,8 @@ Public Class FrmLogin
         Try
             ' Migration runs before the settings are loaded so the loaded settings are already in
             ' the migrated form.
-            Dim x As New xml_migration
-            x.make()
+            Dim migration As New xml_migration
+            migration.make()
             ' Spaces and characters removed by RemoveBadChar are stripped from the Windows user
             ' name, which then selects that user's settings.
             Dim userName As String = System.Environment.UserName

@@ -181,13 +181,13 @@ Public Class FrmSettings
     ''' <summary>
     ''' Only the server and port are filled in. The login, password and folders stay as they are.
     ''' </summary>
-    Private Sub ImapHelp(_m As String)
+    Private Sub ImapHelp(provider As String)
         'varování
         If MsgBox("Změnit nastavení?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "BRADATO Mail Icon") = MsgBoxResult.No Then
             Exit Sub
         End If
 
-        Select Case _m
+        Select Case provider
             Case "gmail"
                 txIMAPserver.Text = "imap.gmail.com"
                 txIMAPport.Text = "993"

@@ -81,9 +81,9 @@ Namespace Global.PelmeDor2
         End Sub
 
         ''' <summary>Every folder below parent, or below the personal namespace when Nothing.</summary>
-        Public Function ListFoldes(parent As IMailFolder) As IList(Of IMailFolder)
+        Public Function ListFolders(parent As IMailFolder) As IList(Of IMailFolder)
             If parent Is Nothing Then Return client.GetFolders(client.PersonalNamespaces(0), False)
-            Return parent.GetSubfolders(False).SelectMany(Function(f) {f}.Concat(ListFoldes(f))).ToList()
+            Return parent.GetSubfolders(False).SelectMany(Function(f) {f}.Concat(ListFolders(f))).ToList()
         End Function
 
         Public Function PrintSslConnectionInfo() As String

@@ -406,8 +406,7 @@ Public Class Kontakt
             ' fails.
             newPersID = Bradato.New_Count_Pers_ID(existFirma)
 
-            ' Values bind to the ? markers by position, so the seventh value lands in TEL PERS
-            ' whatever its name.
+            ' Values bind to the ? markers by position.
             DBcmdNQ.Parameters.Clear()
             DBcmdNQ.Parameters.AddWithValue("@p1", existFirma)
             DBcmdNQ.Parameters.AddWithValue("@p2", Email)
@@ -415,7 +414,7 @@ Public Class Kontakt
             DBcmdNQ.Parameters.AddWithValue("@p4", newJmeno)
             DBcmdNQ.Parameters.AddWithValue("@p5", newPrijmeni)
             DBcmdNQ.Parameters.AddWithValue("@p6", newTitul)
-            DBcmdNQ.Parameters.AddWithValue("@p6", newTelefon)
+            DBcmdNQ.Parameters.AddWithValue("@p7", newTelefon)
             DBcmdNQ.ExecuteNonQuery()
             Bradato.DeltaRec("A", Bradato.IDKonOsoba(existFirma, CStr(newPersID)), "KON OSOBA")
 

@@ -167,7 +167,7 @@ Public Class ObjectCreate
     ''' quotes or more fields are skipped without notice.
     ''' </summary>
     Function getCSVpol() As List(Of globalCSVPol)
-        Dim function_return_value As New List(Of globalCSVPol)
+        Dim csvPolList As New List(Of globalCSVPol)
         Try
             For Each SourceFileName In getAttachListOK(_frm, True)
                 If SourceFileName.ToUpper.EndsWith(".CSV") Then
@@ -181,7 +181,7 @@ Public Class ObjectCreate
                                 CSVrad.MatID = RadekCSV.Split(";")(0)
                                 CSVrad.MN = RadekCSV.Split(";")(1)
                                 CSVrad.MJ = RadekCSV.Split(";")(2)
-                                function_return_value.Add(CSVrad)
+                                csvPolList.Add(CSVrad)
                             Catch ex As Exception
                                 logWrite.Add(EnumlogWriteType.Error, ex.Message, "chyba na řádku", SourceFileName,
                                        RadekCSV)
@@ -196,7 +196,7 @@ Public Class ObjectCreate
             logWrite.Add(EnumlogWriteType.Error, ex.Message)
             MsgBox(ex.Message, , "BRADATO Mail Icon")
         End Try
-        Return function_return_value
+        Return csvPolList
     End Function
 
 

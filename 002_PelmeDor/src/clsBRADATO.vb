@@ -493,7 +493,7 @@ Imports PrileRa
     Private Function NewID(OldID, MAXLEN) As String
         Dim i, Delka As Integer
         Dim NewSuffix As String
-        Dim dsotr As String
+        Dim digits As String
 
         NewID = ""
 
@@ -507,9 +507,9 @@ Imports PrileRa
                 '**** vstup cislo
                 Try
                     'vyhleda v retezci prvni vyskyt cisla
-                    dsotr = "0123456789"
+                    digits = "0123456789"
                     i = Len(OldID)
-                    While InStr(1, dsotr, Mid(OldID, i, 1)) > 0
+                    While InStr(1, digits, Mid(OldID, i, 1)) > 0
                         i = i - 1
                         If i = 0 Then Exit While
                         ' 2010-07-16 -  sekuvacka pro cisla delsi nez 9 znaků
@@ -575,11 +575,11 @@ Imports PrileRa
                     If Not String.IsNullOrEmpty(reader("SAT ID").ToString) Then
                         SatID = CInt(reader("SAT ID").ToString)
                     End If
-                    Dim c = reader("SERIAL NO").ToString
+                    Dim serialNo = reader("SERIAL NO").ToString
                     'Z důvodu možné duplicity pole tabulky UZIV na označení ZPRACOVAL Backend Backup používá jako unikátní pole [UZIV X].
                     'Z toho důvodu se zde kontroluje a inicializuje CustomID link na MAIN s cílem linetě identifikovat MAIN v logu.
-                    If c Like "*-###-*" Then
-                        MainCustomID = CInt(Split(c, "-")(1))
+                    If serialNo Like "*-###-*" Then
+                        MainCustomID = CInt(Split(serialNo, "-")(1))
                     End If
 
                 End If

@@ -15,8 +15,8 @@ Class mailLoad_Outlook
             Select Case cfgXML.xml.oMailItemOutOrIn
                 Case 1
                     Dim PR_SENT_REPRESENTING_EMAIL_ADDRESS As String = "http://schemas.microsoft.com/mapi/proptag/0x007D001E"
-                    Dim AKV As PropertyAccessor = oMailItem.PropertyAccessor
-                    Dim strPR_SENT_REPRESENTING_EMAIL_ADDRESS As String = AKV.GetProperty(PR_SENT_REPRESENTING_EMAIL_ADDRESS)
+                    Dim propertyAccessor As PropertyAccessor = oMailItem.PropertyAccessor
+                    Dim strPR_SENT_REPRESENTING_EMAIL_ADDRESS As String = propertyAccessor.GetProperty(PR_SENT_REPRESENTING_EMAIL_ADDRESS)
                     ' An empty value of this property is read as outgoing mail; any value at all
                     ' counts as incoming.
                     If myIsNull(strPR_SENT_REPRESENTING_EMAIL_ADDRESS) Then
@@ -48,21 +48,21 @@ Class mailLoad_Outlook
     ''' resolved.
     ''' </summary>
     Sub getEmails()
-        Dim MSUserID123 As String
+        Dim emailAddress As String
         Dim myMailReceip As Recipient
         Try
             Select Case GlobalMyMail.mailTypeInOut
                 Case PublicVars.EnumEmailTypeInOut.typeIN
                     'E-mail sender address
-                    MSUserID123 = GetSenderAddress(OneMailOutlook)
-                    GlobalMyMail.mailEmailAddress.Add(MSUserID123)
+                    emailAddress = GetSenderAddress(OneMailOutlook)
+                    GlobalMyMail.mailEmailAddress.Add(emailAddress)
                 Case PublicVars.EnumEmailTypeInOut.typeOUT
                     'E-mail adress CC a BCC
                     For Each myMailReceip In OneMailOutlook.Recipients
                         ' Every recipient with an SMTP address is added, CC and BCC included,
                         ' with no check for duplicates.
-                        MSUserID123 = GetRecipientAddress(myMailReceip)
-                        If MSUserID123 IsNot Nothing Then GlobalMyMail.mailEmailAddress.Add(MSUserID123)
+                        emailAddress = GetRecipientAddress(myMailReceip)
+                        If emailAddress IsNot Nothing Then GlobalMyMail.mailEmailAddress.Add(emailAddress)
 
                     Next myMailReceip
             End Select
@@ -116,27 +116,27 @@ Class mailLoad_Outlook
 
 
     Sub GetAttachments(attachPathTmp As String)
-        Dim attachDisposition As String
+        Dim attachContentID As String
         Try
-            Dim MyMailattach1 As Attachment
+            Dim mailAttachment As Attachment
 
             Dim strAttName As String = Nothing
             Dim sAttInx As Short = 0
-            Dim s1 As String
+            Dim attachFilePath As String
 
             ' The temporary folder is emptied first so files from an earlier mail are not picked
             ' up with this one.
             myFile.CreateDeepFolder(attachPathTmp)
             myFile.FileDeleteAllInFolder(attachPathTmp)
-            For Each MyMailattach1 In OneMailOutlook.Attachments
+            For Each mailAttachment In OneMailOutlook.Attachments
                 Dim OneAttach As New globalMailAttach()
-                strAttName = AttachmentLeafName(MyMailattach1.FileName)
-                sAttInx = MyMailattach1.Index
+                strAttName = AttachmentLeafName(mailAttachment.FileName)
+                sAttInx = mailAttachment.Index
                 ' The 1-based Outlook index prefix keeps attachments with the same name apart,
                 ' e.g. "2_report.pdf" and "3_report.pdf".
-                s1 = Path.Combine(attachPathTmp, sAttInx & "_" & strAttName)
+                attachFilePath = Path.Combine(attachPathTmp, sAttInx & "_" & strAttName)
                 Try
-                    MyMailattach1.SaveAsFile(s1)
+                    mailAttachment.SaveAsFile(attachFilePath)
                 Catch ex As System.Exception
                     logWrite.Add(EnumlogWriteType.Error, "uložení souboru z outlooku", ex.Message)
                     MsgBox(ex.Message, , "BRADATO Mail Icon")
@@ -144,30 +144,30 @@ Class mailLoad_Outlook
                 End Try
                 OneAttach.File = strAttName
                 OneAttach.FileInx = sAttInx
-                OneAttach.FilePath = s1
+                OneAttach.FilePath = attachFilePath
                 OneAttach.inBody = False
-                OneAttach.Size = MyMailattach1.Size
-                Dim MyMailpa As PropertyAccessor = MyMailattach1.PropertyAccessor
+                OneAttach.Size = mailAttachment.Size
+                Dim MyMailpa As PropertyAccessor = mailAttachment.PropertyAccessor
                 ' GetProperty raises an error for an attachment without a content ID.
                 Try
-                    attachDisposition = MyMailpa.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x3712001F")
+                    attachContentID = MyMailpa.GetProperty("http://schemas.microsoft.com/mapi/proptag/0x3712001F")
                 Catch ex As System.Exception
-                    attachDisposition = Nothing
+                    attachContentID = Nothing
                 End Try
                 'http://schemas.microsoft.com/mapi/proptag/0x3704001F (PR_ATTACH_FILENAME)
                 'http://schemas.microsoft.com/mapi/proptag/0x3707001F (PR_ATTACH_LONG_FILENAME)
                 'http://schemas.microsoft.com/mapi/proptag/0x3001001F (PR_DISPLAY_NAME)
                 'http://schemas.microsoft.com/mapi/proptag/0x3712001F (PR_ATTACH_CONTENT_ID)
-                If Not String.IsNullOrEmpty(attachDisposition) Then
+                If Not String.IsNullOrEmpty(attachContentID) Then
                     ' An attachment whose content ID appears in the HTML body, case-insensitive,
                     ' is marked inline; both kinds stay in the list.
-                    If OneMailOutlook.HTMLBody.ToLower.Contains(attachDisposition.ToLower) Then
+                    If OneMailOutlook.HTMLBody.ToLower.Contains(attachContentID.ToLower) Then
                         OneAttach.inBody = True
                     End If
                 End If
                 GlobalMyMail.attachments.Add(OneAttach)
-                MyMailattach1 = Nothing
-            Next MyMailattach1
+                mailAttachment = Nothing
+            Next mailAttachment
 
             GC.Collect()
 
@@ -190,16 +190,16 @@ Class mailLoad_Outlook
     End Function
     Sub Oznac()
         Try
-            Dim s1 As String = PublicVars.Bradato.General_All1_Load("TEXT1", globalBRADATOLogedUserID, "_OUTTYPFLIM", "")
+            Dim flagType As String = PublicVars.Bradato.General_All1_Load("TEXT1", globalBRADATOLogedUserID, "_OUTTYPFLIM", "")
             ' With no flag type configured, nothing on the mail is changed or saved.
-            If s1 = "" Then
+            If flagType = "" Then
                 MsgBox("Není vybrán typ vlajky v konfiguraci pro MS Outlook! Tato zpráva nebude označena!",
                        MsgBoxStyle.Information, "BRADATO Export")
                 Exit Sub
             Else
                 ' A value of 0 keeps the current flag icon, but the rest of the flag is still set.
                 ' A non-numeric value fails CLng and is reported.
-                If CLng(s1) <> 0 Then OneMailOutlook.FlagIcon = CLng(s1)
+                If CLng(flagType) <> 0 Then OneMailOutlook.FlagIcon = CLng(flagType)
             End If
             OneMailOutlook.FlagRequest = "Importováno do RalriTix!"
             OneMailOutlook.FlagDueBy = Now

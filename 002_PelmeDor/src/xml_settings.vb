@@ -21,7 +21,7 @@ Module xml_settings
     Public Sub Settings_BRADATOPath_GetToListBox(ByRef listBox As ListBox)
         Try
             Dim cMax As Integer
-            Dim [cStr] As String
+            Dim path As String
             Dim Inx As Integer
 
             listBox.Items.Clear()
@@ -30,8 +30,8 @@ Module xml_settings
             ' With no entries the box stays empty and the stored index is never applied.
             If cMax > 0 Then
                 For i = 1 To cMax
-                    [cStr] = PublicVars.cfgXML.xml.BRADATO.Path.item(i - 1)
-                    listBox.Items.Add([cStr])
+                    path = PublicVars.cfgXML.xml.BRADATO.Path.item(i - 1)
+                    listBox.Items.Add(path)
                 Next
                 Inx = PublicVars.cfgXML.xml.BRADATO.Path.Inx
                 ' An index outside -1 to count-1 throws. The catch logs it, and the box stays
@@ -48,10 +48,10 @@ Module xml_settings
             listBox.Items.Clear()
             If PublicVars.cfgXML.xml.BRADATO.AttachPaths.item.Count > 0 Then
                 Dim cMax As Integer = PublicVars.cfgXML.xml.BRADATO.AttachPaths.item.Count
-                Dim [cStr] As String
+                Dim path As String
                 For i = 1 To cMax
-                    [cStr] = PublicVars.cfgXML.xml.BRADATO.AttachPaths.item(i - 1)
-                    listBox.Items.Add([cStr])
+                    path = PublicVars.cfgXML.xml.BRADATO.AttachPaths.item(i - 1)
+                    listBox.Items.Add(path)
                 Next
                 listBox.SelectedIndex = PublicVars.cfgXML.xml.BRADATO.AttachPaths.Inx
             End If

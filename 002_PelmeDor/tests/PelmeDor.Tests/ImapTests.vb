@@ -63,7 +63,7 @@ Public Class ImapTests
         Assert.Contains("IMAP4rev1", GlobalImapClient.Capabilities())
         Assert.StartsWith("Spojení není šifrováno", GlobalImapClient.PrintSslConnectionInfo())
         Folder("in" & tag).Create("sub", True)
-        Dim names = GlobalImapClient.ListFoldes(Nothing).Select(Function(f) f.ToString()).ToList()
+        Dim names = GlobalImapClient.ListFolders(Nothing).Select(Function(f) f.ToString()).ToList()
         Assert.Contains("INBOX", names)
         Assert.Contains("in" & tag & "/sub", names)
         cfgXML.xml.IMAP.passDecrypt = "spatne"
