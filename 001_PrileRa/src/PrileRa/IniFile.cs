@@ -24,7 +24,7 @@ namespace PrileRa
         public IniFile(string IniPath = null)
         {
             // A relative path is resolved against the current directory at construction time.
-            Path = new FileInfo(IniPath ?? EXE + ".ini").FullName.ToString();
+            Path = new FileInfo(IniPath ?? EXE + ".ini").FullName;
         }
 
         string privateRead(string Section, string Key, string DefVal)

@@ -39,7 +39,7 @@ namespace PrileRa
                 }
                 else
                 {
-                    returns.Add(String.Format("{0}", info.Version));
+                    returns.Add(info.Version);
                 }
             }
             return returns;

@@ -141,10 +141,7 @@ namespace TelmeVia
             // Neither is anchored, so a longer text still matches.
             var pattern = strict ? @"[VP].{5}\d{4}.{6}" : @"[VP].{5}\d{4}.{0,6}";
             var result = System.Text.RegularExpressions.Regex.Match(_PohybKeyFull, pattern, System.Text.RegularExpressions.RegexOptions.IgnoreCase);
-            if (result.Success)
-                return true;
-            else
-                return false;
+            return result.Success;
         }
         public PohybKey()
         {

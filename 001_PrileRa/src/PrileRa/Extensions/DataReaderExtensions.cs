@@ -21,7 +21,7 @@ namespace PrileRa.Extensions
             T value = default(T); //default
             try
             {
-                object objVal = ((System.Data.IDataRecord)(dr))[name];
+                object objVal = dr[name];
                 if (!objVal.Equals(DBNull.Value))
                 {
                     // Plain unboxing cast: the column's type must match T exactly, e.g. an int
