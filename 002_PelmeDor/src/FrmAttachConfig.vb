@@ -38,7 +38,6 @@ Public Class FrmAttachConfig
                 cfgXML.xml.BRADATO.AttachPaths.item.Add(FolderBrowserDialog.SelectedPath)
                 cfgXML.Save()
                 xml_settings.Settings_BRADATOAttach_Paths_GetToListBox(LBAttachPaths)
-            Else
             End If
 
         Catch ex As Exception

@@ -198,9 +198,7 @@ Public Class FrmExportEmail
 
             ' Any result other than Cancel keeps the index the dialog stored. Cancel sets -99,
             ' which SetAttachPath treats as no choice.
-            If vBoxRes <> DialogResult.Cancel Then
-
-            Else
+            If vBoxRes = DialogResult.Cancel Then
                 cfgXML.xml.BRADATO.AttachPaths.Inx = -99
                 cfgXML.Save()
             End If
@@ -931,7 +929,7 @@ Public Class FrmExportEmail
                             vRData = vCmd.ExecuteReader
                             If vRData.HasRows Then
                                 While vRData.Read
-                                    vSmanJedList.AddRange(CStr(vRData.Item("SMAN JED").ToString).Split({";"c}, StringSplitOptions.RemoveEmptyEntries))
+                                    vSmanJedList.AddRange(vRData.Item("SMAN JED").ToString.Split({";"c}, StringSplitOptions.RemoveEmptyEntries))
                                 End While
                             End If
                             vRData.Close()

@@ -130,8 +130,7 @@ Public Class Kontakt
 
                 ' With no person match, columns 2–4 keep what step 1 wrote. A single person match
                 ' overwrites the company from step 1 with the person's FIRMA ID.
-                If Not reader.HasRows Then
-                Else
+                If reader.HasRows Then
                     myCounter = 0
                     Do While reader.Read()
                         myCounter = myCounter + 1
@@ -303,7 +302,6 @@ Public Class Kontakt
                 ' returns True.
                 Call DoplneniDoBRADATO_NewOsoba(wEmail, wFirmaID, retPersID, wPersonJmeno, wPersonPrijmeni, wPersonTitul, wPersonTelefon)
                 retFirmaID = wFirmaID
-                retPersID = retPersID
 
             ElseIf myIsNull(wFirmaID) And myIsNull(wPersID) And Not myIsNull(wFirmaNAP) And (Not myIsNull(wPersonJmeno) Or Not myIsNull(wPersonPrijmeni)) Then
 
@@ -314,7 +312,6 @@ Public Class Kontakt
                 If Not DoplneniDoBRADATO_NewFirma("", wFirmaNAP, "") Then Return False
                 Call DoplneniDoBRADATO_NewOsoba(wEmail, wFirmaNAP, retPersID, wPersonJmeno, wPersonPrijmeni, wPersonTitul, wPersonTelefon)
                 retFirmaID = wFirmaNAP
-                retPersID = retPersID
 
             ElseIf myIsNull(wFirmaID) And myIsNull(wPersID) And Not myIsNull(wFirmaNAP) And myIsNull(wPersonJmeno) And myIsNull(wPersonPrijmeni) Then
 

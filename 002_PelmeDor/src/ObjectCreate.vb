@@ -24,8 +24,6 @@ Public Class ObjectCreate
         Dim strFileName As String
         Dim strDestFileName As String
 
-        Dim mCmdDelta As New OleDb.OleDbCommand
-
         Try
 
             Dim pBRADATOPath As String = RootObject_Get(_frm.LabelBRADATOPath.Text)
@@ -155,8 +153,6 @@ Public Class ObjectCreate
             logWrite.Add(EnumlogWriteType.Error, ex.Message)
             MsgBox(ex.Message, , "BRADATO Mail Icon")
         End Try
-
-        mCmdDelta = Nothing
 
     End Sub
 
@@ -323,13 +319,10 @@ Public Class ObjectCreate
 
             If CBool(PZF) Then
                 If Not (myIsNull(strFirma) Or strFirma = "") Then
-                    Dim StrTempPref As String = ""
                     If myIsNull(strShortID) Or strShortID = "" Then
-                        StrTempPref = Left(FixFilePath(strFirma), 4)
-                        strPref = strPref & StrTempPref
+                        strPref = strPref & Left(FixFilePath(strFirma), 4)
                     Else
-                        StrTempPref = strShortID
-                        strPref = strPref & StrTempPref
+                        strPref = strPref & strShortID
                     End If
                 End If
             End If
@@ -342,13 +335,10 @@ Public Class ObjectCreate
 
             If CBool(SZF) Then
                 If Not (myIsNull(strFirma) Or strFirma = "") Then
-                    Dim StrTempSuf As String = ""
                     If myIsNull(strShortID) Or strShortID = "" Then
-                        StrTempSuf = Left(FixFilePath(strFirma), 4)
-                        strSuf = strSuf & StrTempSuf
+                        strSuf = strSuf & Left(FixFilePath(strFirma), 4)
                     Else
-                        StrTempSuf = strShortID
-                        strSuf = strSuf & StrTempSuf
+                        strSuf = strSuf & strShortID
                     End If
                 End If
             End If

@@ -47,7 +47,7 @@ Imports PrileRa
 
     Public Property isSQL As Boolean
         Get
-            Return IIf(mDBBackEnd = 1, True, False)
+            Return mDBBackEnd = 1
         End Get
         Set(value As Boolean)
         End Set

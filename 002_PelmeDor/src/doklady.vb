@@ -18,7 +18,7 @@ Public Class Doklady
             ObjC = New ObjectCreate(_frm)
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
-            MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
     End Sub
 
@@ -94,7 +94,7 @@ Public Class Doklady
 
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
-            MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
         Return _OK
     End Function
@@ -136,7 +136,7 @@ Public Class Doklady
 
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
-            MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
         Return _OK
     End Function
@@ -155,7 +155,7 @@ Public Class Doklady
             retVal = True
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
-            MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
         CheckFirst = retVal
     End Function
@@ -199,7 +199,7 @@ Public Class Doklady
             Return True
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
-            MsgBox(ex.Message, MsgBoxStyle.Exclamation Or MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
         End Try
         Return False
     End Function

@@ -54,12 +54,6 @@ Public Class FrmTemp
             AddHandler Me.ButtonClose.MouseMove, AddressOf Me.ButtonClose_MouseMove
             AddHandler Me.ButtonClose.MouseLeave, AddressOf Me.ButtonClose_MouseLeave
 
-            Select Case Me.Name
-                Case "FrmExportEmail"
-                Case Else
-
-            End Select
-
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, ex.Message)
         End Try

@@ -143,8 +143,6 @@ Public Class mailLoad
         Catch ex As Exception
             logWrite.Add(EnumlogWriteType.error, {ex.Message})
             MsgBox(ex.Message, , "BRADATO Mail Icon")
-        Finally
-
         End Try
         Return forIMAP
     End Function
@@ -263,14 +261,9 @@ Public Class mailLoadToForm
             Call New Kontakt().FindOnLoad(frm)  'vyhledá zda adresa patří kontaktu
 
             If Not GlobalMyMail.mailBody_Error Then
-                Select Case globalMainMode
-                    Case EnumMainMode.Outlook
-                        ' Replace does not rescan its own output, so three line breaks in a row
-                        ' become two, not one.
-                        GlobalMyMail.MailBody = GlobalMyMail.MailBody.Replace(vbCrLf & vbCrLf, vbCrLf)
-                    Case EnumMainMode.IMAP
-                        GlobalMyMail.MailBody = GlobalMyMail.MailBody.Replace(vbCrLf & vbCrLf, vbCrLf)
-                End Select
+                ' Replace does not rescan its own output, so three line breaks in a row become
+                ' two, not one.
+                GlobalMyMail.MailBody = GlobalMyMail.MailBody.Replace(vbCrLf & vbCrLf, vbCrLf)
                 frm.mailBodyEdit()
             Else
                 ' The body could not be read, so the HTML source is shown read-only instead of the

@@ -25,9 +25,8 @@ Class mailLoad_IMAP
 
                 '=== Mail jako příloha
                 If TypeOf attachment Is MimeKit.MessagePart Then
-                    Dim Message As MimeKit.MessagePart = attachment
-                    attachFileName = Message.ContentDisposition?.FileName
-                    Dim attachFile As MimeKit.MessagePart = Message
+                    Dim attachFile As MimeKit.MessagePart = attachment
+                    attachFileName = attachFile.ContentDisposition?.FileName
 
                     If (String.IsNullOrEmpty(attachFileName)) Then
                         ' An attached message without a file name gets a default name; the index

@@ -157,8 +157,7 @@ Public Class obdazo
 
                         If dtrd.HasRows Then
                             dtrd.Read()
-                            Dim str As String = dtrd.Item("POZICE").ToString
-                            intPOSITION = Convert.ToInt32(str)
+                            intPOSITION = Convert.ToInt32(dtrd.Item("POZICE").ToString)
                         Else
                             'prazdna - nula
                             intPOSITION = 0
