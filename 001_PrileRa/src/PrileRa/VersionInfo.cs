@@ -13,12 +13,12 @@ namespace PrileRa
         /// Scans the entry assembly and its direct references for names starting with any prefix.
         /// An assembly matching two prefixes is listed twice.
         /// </summary>
-        public List<string> GetList(string[] pNamesPefix, bool WithFile = true)
+        public List<string> GetList(string[] pNamesPrefix, bool WithFile = true)
         {
             List<AssIdVer> myList = new List<AssIdVer>();
             foreach (Assembly ass in GetListOfEntryAssemblyWithReferences())
             {
-                foreach (var pNamePrefix in pNamesPefix)
+                foreach (var pNamePrefix in pNamesPrefix)
                 {
                     if (ass.GetName().Name.StartsWith(pNamePrefix))
                     {

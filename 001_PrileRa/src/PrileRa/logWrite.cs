@@ -38,8 +38,8 @@ namespace PrileRa
         /// </summary>
         public static void Add(EnumlogWriteType type, System.Exception pex, params object[] parArr)
         {
-            string[] ex = new string[] { "{" + pex.GetType().FullName + "} " + pex.Message };
-            Add(type, ex.Concat(parArr).ToArray());
+            string[] exText = new string[] { "{" + pex.GetType().FullName + "} " + pex.Message };
+            Add(type, exText.Concat(parArr).ToArray());
         }
 
         public static void Add(EnumlogWriteType type, params object[] parArr)
