@@ -82,9 +82,9 @@ Module ExportModules
             myCMD.Parameters.AddWithValue("@p13", GlobalMyMail.listMailPrijOdde)
 
             'vytvoření objectID
-            Dim xObjID As New ObjectCreate(Frm)
+            Dim objC As New ObjectCreate(Frm)
             ' If ObjectID is still Nothing after this call, ENCL JED is stored as NULL.
-            xObjID.Uloz("JEDNANI", CStr(NewID), FirmaID, ObjectID)
+            objC.Uloz("JEDNANI", CStr(NewID), FirmaID, ObjectID)
             myCMD.Parameters.AddWithValue("@p14", IIf(IsNothing(ObjectID), DBNull.Value, ObjectID))
 
             '@p15: readFlag
@@ -119,7 +119,7 @@ Module ExportModules
         'Vstup: original text
         'Vystup: finalni zkraceny text
         '-----------------------------------------------------------------------------------------------------------------
-        Dim tmpReplace As String, finalText As String
+        Dim tmpReplace As String, cutText As String
         Dim arrShort As Object
         Dim indexOpen As Long, indexClose As Long
 
@@ -136,11 +136,11 @@ Module ExportModules
             If mydtr.HasRows = True Then
                 tmpReplace = origText
                 While mydtr.Read
-                    finalText = mydtr.Item("MEMO1").ToString
+                    cutText = mydtr.Item("MEMO1").ToString
 
-                    If InStr(finalText, "*") <> 0 Then
+                    If InStr(cutText, "*") <> 0 Then
 
-                        arrShort = Split(finalText, "*")
+                        arrShort = Split(cutText, "*")
 
                         indexOpen = InStr(tmpReplace, arrShort(0))
                         indexClose = InStrRev(tmpReplace, arrShort(UBound(arrShort))) + IIf(Len(arrShort(UBound(arrShort))) > 1, Len(arrShort(UBound(arrShort))), 1)
@@ -153,13 +153,13 @@ Module ExportModules
                             ' Example: entry "<sig>*</sig>" on "Hello<sig>bye</sig>end" gives
                             ' indexOpen 6 and indexClose 14 + 6 = 20, so "<sig>bye</sig>" is cut
                             ' and "Helloend" remains.
-                            finalText = Mid(tmpReplace, indexOpen, indexClose - indexOpen)
+                            cutText = Mid(tmpReplace, indexOpen, indexClose - indexOpen)
                         End If
                     End If
 
                     ' Every occurrence is removed, and each entry works on text already shortened
                     ' by earlier entries.
-                    tmpReplace = Replace(tmpReplace, finalText, "")
+                    tmpReplace = Replace(tmpReplace, cutText, "")
                 End While
                 blacklistCutter = tmpReplace
             Else
@@ -184,12 +184,12 @@ Module ExportModules
                 result = ""
             Else
 
-                Dim tmpTxt As String, StrLength As Integer = 0
+                Dim tmpTxt As String, passCount As Integer = 0
 
                 result = InputStr
                 '---smazat  vicenasobne mezery ve vstupnim textu             
                 Do
-                    StrLength = StrLength + 1
+                    passCount = passCount + 1
                     tmpTxt = result
                     result = Replace(result, vbTab, " ")
                     result = Replace(result, "  ", " ")
@@ -203,7 +203,7 @@ Module ExportModules
                     result = Replace(result, " " & vbCrLf, vbCrLf)
                     result = Replace(result, vbCrLf & " ", vbCrLf)
 
-                Loop Until Len(result) >= Len(tmpTxt) Or StrLength >= 10000
+                Loop Until Len(result) >= Len(tmpTxt) Or passCount >= 10000
                 ' The cut applies to the cleaned text; the sign of CharCutNo is ignored and 0
                 ' keeps the full length.
                 If Math.Abs(CharCutNo) > 0 Then result = Left(result, Math.Abs(CharCutNo))

@@ -908,11 +908,11 @@ Public Class FrmExportEmail
 
                         Select Case globalMainMode
                             Case EnumMainMode.Outlook
-                                Dim vA As New mailLoad_Outlook
-                                vA.Oznac()
+                                Dim vOutlook As New mailLoad_Outlook
+                                vOutlook.Oznac()
                             Case EnumMainMode.IMAP
-                                Dim vA As New mailLoad_IMAP
-                                vA.MailMove()
+                                Dim vImap As New mailLoad_IMAP
+                                vImap.MailMove()
                         End Select
                         ' Closes by itself after 3000 ms.
                         MessageBox_AutoClosing.ShowA("Zpráva byla exportována do jednání.", "", MessageBoxButtons.OK, MessageBoxIcon.Information, 3000)
@@ -958,11 +958,11 @@ Public Class FrmExportEmail
                         Bradato.DeltaRec("U", DuplJednaniId, "JEDNANI")
                         Select Case globalMainMode
                             Case EnumMainMode.Outlook
-                                Dim vA As New mailLoad_Outlook
-                                vA.Oznac()
+                                Dim vOutlook As New mailLoad_Outlook
+                                vOutlook.Oznac()
                             Case EnumMainMode.IMAP
-                                Dim vA As New mailLoad_IMAP
-                                vA.MailMove()
+                                Dim vImap As New mailLoad_IMAP
+                                vImap.MailMove()
                         End Select
                         MsgBox("Osoby na vědomí byly v RalriTix aktualizovány!", MsgBoxStyle.Information, "BRADATO Mail Icon")
 

@@ -34,7 +34,7 @@ Public Class FrmIMAPselectMail
 
     Private Sub ListView1_DoubleClick(sender As Object, e As EventArgs) Handles ListView1.DoubleClick
         Try
-            Dim MailUId As String = ListView1.SelectedItems(0).Tag
+            Dim mailIndex As String = ListView1.SelectedItems(0).Tag
             Dim index As Short = ListView1.SelectedItems(0).Index
             ' Strikeout marks messages handled in this session; a reload rebuilds the items and
             ' drops the mark.
@@ -45,12 +45,12 @@ Public Class FrmIMAPselectMail
             End If
 
             ' Tag is empty for messages without a sender, which are refused here.
-            If String.IsNullOrEmpty(MailUId) Then
+            If String.IsNullOrEmpty(mailIndex) Then
                 MsgBox("Tento email nelze zpracovat!", MsgBoxStyle.Exclamation, "BRADATO Mail Icon")
                 Exit Sub
             End If
             LoadingShow(True)
-            OneMailImap = GlobalImapClient.GetMessage(CInt(MailUId))
+            OneMailImap = GlobalImapClient.GetMessage(CInt(mailIndex))
             Me.Cursor = Cursors.WaitCursor
             ' Lets the cursor and loading label paint before the blocking load.
             Application.DoEvents()

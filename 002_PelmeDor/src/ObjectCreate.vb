@@ -276,7 +276,7 @@ Public Class ObjectCreate
     ''' E.g. with PZF and PCJ on, short ID "ABC", document "1234" and file "offer.pdf", the result
     ''' is "ABC1234-offer.pdf". Returns "" on error.
     ''' </summary>
-    Private Function Attach_PrefixSuffix(ByVal lngCJ As String, ByVal strFName As String, ByVal strFirma As String,
+    Private Function Attach_PrefixSuffix(ByVal strCJ As String, ByVal strFName As String, ByVal strFirma As String,
                                          ByVal PZF As String, ByVal SZF As String,
                                          ByVal PDATUM As String, ByVal SDATUM As String,
                                          ByVal PCJ As String, ByVal SCJ As String,
@@ -330,7 +330,7 @@ Public Class ObjectCreate
                 strPref = strPref & DateTime.Now.ToString("yyyyMMdd")
             End If
             If CBool(PCJ) Then
-                strPref = strPref & lngCJ
+                strPref = strPref & strCJ
             End If
 
             If CBool(SZF) Then
@@ -346,7 +346,7 @@ Public Class ObjectCreate
                 strSuf = strSuf & DateTime.Now.ToString("yyyyMMdd")
             End If
             If CBool(SCJ) Then
-                strSuf = strSuf & lngCJ
+                strSuf = strSuf & strCJ
             End If
 
             'pomocne podtrzeni

@@ -352,7 +352,7 @@ Public Class mailLoadToForm
                         img.Dispose()
                         ' Skips the icon step, because the thumbnail already serves as the
                         ' preview.
-                        GoTo seIF
+                        GoTo AddListItem
                     End If
                     '=== přípony pres priradenou ikonu
                     Dim ikona As Icon = My.Resources.if_file_173011
@@ -367,7 +367,7 @@ Public Class mailLoadToForm
                     ' The plain icon keeps the image indexes in step with the items.
                     ilAttach.Images.Add(attachment.File, My.Resources.if_file_173011)
                 End Try
-seIF:
+AddListItem:
                 lvAttach.Items.Add(AttacheNameShort(attachment.File))
                 lvItemi = lvAttach.Items.Count - 1
                 lvAttach.Items.Item(lvItemi).Checked = True

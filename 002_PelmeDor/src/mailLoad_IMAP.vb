@@ -81,9 +81,9 @@ Class mailLoad_IMAP
                     ContentID = ""
                     ' Content-ID is stored inside angle brackets; they are stripped so the bare id
                     ' can be found in the HTML, where it is referenced as cid:id.
-                    For Each tt In attachment.Headers
-                        If tt.Field.Equals("Content-ID", StringComparison.OrdinalIgnoreCase) Then
-                            ContentID = tt.Value.ToString
+                    For Each header In attachment.Headers
+                        If header.Field.Equals("Content-ID", StringComparison.OrdinalIgnoreCase) Then
+                            ContentID = header.Value.ToString
                             ContentID = ContentID.Replace("<", "").Replace(">", "")
                             Exit For
                         End If

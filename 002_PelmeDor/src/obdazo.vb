@@ -218,7 +218,7 @@ Public Class obdazo
 ' Each pass reads the row after the previous one, up to a row with empty column A whose column D
 ' starts with "Delivery Address", or up to the sheet's last used row.
             Dim intLastLn As Integer = oApp.ActiveCell.SpecialCells(11).Row ' 11 = xlCellTypeLastCell
-Dos:
+NextRow:
 
             intLn = intLn + 1
             If intLn > intLastLn Then GoTo Done
@@ -319,7 +319,7 @@ Consumed:
                 cmd.ExecuteNonQuery()
                 cmd.Dispose()
             End If
-            GoTo Dos
+            GoTo NextRow
 Done:
             If Len(strErr) > 0 Then
                 'Zobrazit hlášku pokud jsou zboží, která se nenašla v číselníku
