@@ -356,8 +356,7 @@ Public Class Kontakt
 
             If Not reader.HasRows Then
 
-                DBcmdNQ = New OleDbCommand("KONTAKT", Bradato.mDBSwitch(1))
-                DBcmdNQ.CommandText = "INSERT INTO [KONTAKT] ([FIRMA ID],[EMAIL KON],[TEL KON]) VALUES (?,?,?)"
+                DBcmdNQ = New OleDbCommand("INSERT INTO [KONTAKT] ([FIRMA ID],[EMAIL KON],[TEL KON]) VALUES (?,?,?)", Bradato.mDBSwitch(1))
                 ' OleDb binds the ? markers in the order parameters are added; the names are not
                 ' used.
                 DBcmdNQ.Parameters.Clear()
@@ -396,8 +395,7 @@ Public Class Kontakt
 
         Try
 
-            DBcmdNQ = New OleDbCommand("KON OSOBA", Bradato.mDBSwitch(1))
-            DBcmdNQ.CommandText = "INSERT INTO [KON OSOBA] ([FIRMA ID],[EMAIL PERS],[PERS ID],[JMENO PERS],[PRIJMENI PERS],[TITUL PERS],[TEL PERS]) VALUES (?,?,?,?,?,?,?)"
+            DBcmdNQ = New OleDbCommand("INSERT INTO [KON OSOBA] ([FIRMA ID],[EMAIL PERS],[PERS ID],[JMENO PERS],[PRIJMENI PERS],[TITUL PERS],[TEL PERS]) VALUES (?,?,?,?,?,?,?)", Bradato.mDBSwitch(1))
 
             ' newPersID is set before the insert, so the caller receives it even when the insert
             ' fails.

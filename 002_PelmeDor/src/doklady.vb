@@ -52,7 +52,7 @@ Public Class Doklady
     End Function
     Public Function pObj() As Boolean
         Dim doklad_ID As String
-        Dim cmd As New OleDb.OleDbCommand
+        Dim cmd As OleDb.OleDbCommand
         Dim _OK As Boolean = False
 
         Try
@@ -100,7 +100,7 @@ Public Class Doklady
     End Function
     Public Function Nabidka() As Boolean
         Dim doklad_ID As String
-        Dim cmd As New OleDb.OleDbCommand
+        Dim cmd As OleDb.OleDbCommand
         Dim _OK As Boolean = False
 
         Try
@@ -164,7 +164,7 @@ Public Class Doklady
         ' Positions are numbered from 1 and written as three-digit text, e.g. 7 becomes "007".
         ' From 1000 on they have four digits.
         Dim poz As Int16 = 1
-        Dim cmd As New OleDb.OleDbCommand
+        Dim cmd As OleDb.OleDbCommand
 
         Try
             Dim lstcsv As List(Of globalCSVPol) = ObjC.getCSVpol()
