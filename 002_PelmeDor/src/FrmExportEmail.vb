@@ -467,7 +467,6 @@ Public Class FrmExportEmail
     Public Sub LoadComboExistPers()
 
         Dim vSQL As String
-        Dim vINX As Integer = 0
         Dim vArray As New ArrayList
         Dim vFirmaID As String = ComboExistFirmaID.Text
 
@@ -500,7 +499,6 @@ Public Class FrmExportEmail
                     ' vArray, which is cleared for each row.
                     arrayListComboExistPers.Add(vArray.Clone)
                     ComboExistPers.Items.Add(vArray(1) & " " & vArray(2))
-                    vINX += 1
                 End While
                 vRData.Close()
                 vCmd = Nothing
@@ -809,12 +807,10 @@ Public Class FrmExportEmail
     ''' Only regions with [FLAG KONTAKT] = 1 are offered. The list loads once, on the first click.
     ''' </summary>
     Private Sub LoadComboOblast()
-        Dim vArray As New ArrayList
         Try
             If ComboOblastID.Items.Count = 0 Then
                 ComboOblastID.DataSource = Nothing
                 Me.Cursor = Cursors.WaitCursor
-                vArray.Add("")
 
                 Dim sql As New Text.StringBuilder
 

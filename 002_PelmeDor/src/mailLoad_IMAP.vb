@@ -10,7 +10,6 @@ Imports MimeKit
 Class mailLoad_IMAP
     Public Sub GetAttachments(attachPathTmp As String)
         Dim ContentID As String
-        Dim attachFileindex As Integer = 0
 
         Try
             Dim attachFileName As String = Nothing
