@@ -45,7 +45,7 @@ namespace PrileRa
         public static void Add(EnumlogWriteType type, params object[] parArr)
         {
 
-            string time = "", callers = "", infoSec = "", text = "", line = "";
+            string time = "", callers = "", infoSecText = "", text = "", line = "";
             string logPath = Path.Combine(myFile.App_Path(false), "logs");
             if (type == EnumlogWriteType.debug)
             {
@@ -56,7 +56,7 @@ namespace PrileRa
             try
             {
                 time = "[" + DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss.fff") + "] ";
-                if (!String.IsNullOrEmpty(InfoSec)) infoSec = "{" + InfoSec + "} ";
+                if (!String.IsNullOrEmpty(InfoSec)) infoSecText = "{" + InfoSec + "} ";
 
                 StackTrace stackTrace = new StackTrace();
 
@@ -96,7 +96,7 @@ namespace PrileRa
 
                 text = string.Join(" | ", parArr);
                 // noNotify entries are marked in the text and added to the error list like errors.
-                if (type == EnumlogWriteType.noNotify) line = time + infoSec + ">> noNotify << " + callers + text; else line = time + infoSec + callers + text;
+                if (type == EnumlogWriteType.noNotify) line = time + infoSecText + ">> noNotify << " + callers + text; else line = time + infoSecText + callers + text;
                 switch (type) { case EnumlogWriteType.error: case EnumlogWriteType.noNotify: HasError.HasErrorMsgList.Add(new HasError.HasErrorMsgStuct() { Type = type, Text = line }); HasError.flagHasError = true; break; }
                 // After recording, noNotify is mapped to error, so it lands in the error log file.
                 if (type == EnumlogWriteType.noNotify) type = EnumlogWriteType.error;
